@@ -1,0 +1,64 @@
+Partial Class frmFixit4
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnOpen As System.Windows.Forms.Button
+    Friend WithEvents btnManEntry As System.Windows.Forms.Button
+    Friend WithEvents btninpformat As System.Windows.Forms.Button
+    Friend WithEvents lblMaxIter As System.Windows.Forms.Label
+    Friend WithEvents txtMaxIter As System.Windows.Forms.TextBox
+    Friend WithEvents btnLS As System.Windows.Forms.Button
+    Friend WithEvents btnVEinput As System.Windows.Forms.Button
+    Friend WithEvents btnVEoutput As System.Windows.Forms.Button
+    Friend WithEvents lblPlanOpt As System.Windows.Forms.Label
+    Friend WithEvents checkFpts As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkee As System.Windows.Forms.CheckBox
+    Friend WithEvents checkdir As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkza As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkdis As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkazi As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkhei As System.Windows.Forms.CheckBox
+    Friend WithEvents Checkout As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtsf As System.Windows.Forms.TextBox
+    Friend WithEvents btnRePlot As System.Windows.Forms.Button
+    Friend WithEvents ofdOpenFiles As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents picPlan As System.Windows.Forms.PictureBox
+    Friend WithEvents chkDump As System.Windows.Forms.CheckBox
+    Friend WithEvents picLogo As System.Windows.Forms.PictureBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblCursor As System.Windows.Forms.Label
+    Friend WithEvents lblStatus As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents opt1D As System.Windows.Forms.RadioButton
+    Friend WithEvents opt2D As System.Windows.Forms.RadioButton
+    Friend WithEvents opt3D As System.Windows.Forms.RadioButton
+    Friend WithEvents txtOut As System.Windows.Forms.TextBox
+    Friend WithEvents lblVF As System.Windows.Forms.Label
+    Friend WithEvents btnZoomin As System.Windows.Forms.Button
+    Friend WithEvents btnzoomout As System.Windows.Forms.Button
+    Friend WithEvents btnUp As System.Windows.Forms.Button
+    Friend WithEvents btnDown As System.Windows.Forms.Button
+    Friend WithEvents btnL As System.Windows.Forms.Button
+    Friend WithEvents btnR As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents checkSpts As System.Windows.Forms.CheckBox
+    Friend WithEvents txtnPl As System.Windows.Forms.TextBox
+    Friend WithEvents lblCursorN As System.Windows.Forms.Label
+    Friend WithEvents Checktip As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents chkScrnTip As System.Windows.Forms.CheckBox
+    Friend WithEvents chkobsdisPtl As System.Windows.Forms.CheckBox
+    Friend WithEvents txtmmpixel As System.Windows.Forms.TextBox
+    Friend WithEvents lblEEscale As System.Windows.Forms.Label
+    Friend WithEvents btnkml As System.Windows.Forms.Button
+    Friend WithEvents chkLF As System.Windows.Forms.CheckBox
+    Friend WithEvents btnAppCoords As System.Windows.Forms.Button
+    Friend WithEvents chkPtNames As System.Windows.Forms.CheckBox
+    Friend WithEvents btnL1Test As System.Windows.Forms.Button
+    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents chkFindNear As System.Windows.Forms.CheckBox
+    Friend WithEvents chkarcs As System.Windows.Forms.CheckBox
+    Friend WithEvents lblMaxvs As System.Windows.Forms.Label
+    Friend WithEvents CheckLowr As System.Windows.Forms.CheckBox
+
+End Class
