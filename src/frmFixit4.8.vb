@@ -308,6 +308,14 @@ ERRORINVERT:    '********** Change for repeat points *******************
         End Select
     End Function
 
+    Private Function PopeTau(ByVal N As Short, ByVal R As Short) As Double
+        'PopeTau gets Pope's tau critical value for the largest |v/sv| at an overall 5% level
+        'for N observations and R degrees of freedom: two-tailed at 0.05/N per observation
+        If R <= 1 Then Return 1
+        Dim T As Double = MathNet.Numerics.Distributions.StudentT.InvCDF(0, 1, R - 1, 1 - 0.05 / N / 2)
+        PopeTau = T * Math.Sqrt(R) / Math.Sqrt(R - 1 + T * T)
+    End Function
+
     Private Function Fvalue1(ByVal NU As Short) As Double
         'Fvalue1 gets the required value of F .05 given NU degrees of freedom
         'for use in Variance Factor estimation in MSB
