@@ -430,6 +430,29 @@ ErrorHandler:
 
     End Sub
 
+    Private Sub btnL1Test_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnL1Test.Click
+        ' Fits y = a + b x by L1_adjust to six points on y = 2 + 0.5 x, point 4 carrying a blunder
+        ' of +5. The L1 fit passes through the good points and leaves the blunder's residual whole.
+        Const M As Short = 6, N As Short = 2
+        Dim A(M + 2, N + 2), b(M), x(N), resid(M) As Double
+        Dim S(M) As Integer
+        Dim i As Short
+        Dim msg As String = "L1 Test: y = a + b x fitted to 6 points, point 4 has a blunder of +5" & vbCrLf
+        For i = 1 To M
+            A(i, 1) = 1
+            A(i, 2) = i
+            b(i) = 2 + 0.5 * i
+            If i = 4 Then b(i) = b(i) + 5
+        Next i
+        L1_adjust(A, b, x, M, N, resid, S)
+        msg = msg & "Solution: a = " & FN(x(1), 7, 3) & "  b = " & FN(x(2), 7, 3) & vbCrLf & "Residuals:"
+        For i = 1 To M
+            msg = msg & FN(resid(i), 8, 3)
+        Next i
+        msg = msg & vbCrLf & "Rank: " & A(M + 1, N + 2) & "  Minimum sum of |v|: " & FN(A(M + 1, N + 1), 7, 3) & "  L1 Exit Code: " & A(M + 2, N + 1) & "  Simplex iterations: " & A(M + 2, N + 2)
+        MessageBox.Show(msg, "L1 Test")
+    End Sub
+
     
 
     'this function written to allow repeated zooms without many changes

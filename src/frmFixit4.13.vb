@@ -198,7 +198,7 @@ Partial Public Class frmFixit4
         If txtnPl.Text <> Nothing Then rePlot()
     End Sub
 
-    Private Sub checklowr_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Checkout.CheckStateChanged
+    Private Sub checklowr_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckLowr.CheckStateChanged
         If txtnPl.Text <> Nothing Then rePlot()
     End Sub
 

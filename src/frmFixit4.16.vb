@@ -121,6 +121,9 @@ Partial Public Class frmFixit4
         AvX = 0 : AvY = 0 : AvH = 0
         For I = 1 To NumPnts
             AvX = AvX + CCC(I) : AvY = AvY + NNN(I) : AvH = AvH + HHH(I)
+            If CCC(I) <> 0 Then NoOfNamesX = NoOfNamesX + 1
+            If NNN(I) <> 0 Then NoOfNamesY = NoOfNamesY + 1
+            If HHH(I) <> 0 Then NoOfNamesH = NoOfNamesH + 1
         Next I
         If NoOfNamesX > 0 Then AvX = AvX / NoOfNamesX
         If NoOfNamesY > 0 Then AvY = AvY / NoOfNamesY

@@ -919,7 +919,7 @@ Partial Public Class frmFixit4
                 If sd = 0 Then sd = 1
                 obsSd(nObs) = sd
                 If simFlag Then
-                    obsValue(nObs) = atan2d(eastings(obsFrom(nObs)) - eastings(obsTo(nObs)), northings(obsFrom(nObs)) - northings(obsTo(nObs)))
+                    obsValue(nObs) = atan2d(eastings(obsTo(nObs)) - eastings(obsFrom(nObs)), northings(obsTo(nObs)) - northings(obsFrom(nObs)))
                 Else
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in Azimuth lines should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)

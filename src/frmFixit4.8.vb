@@ -267,7 +267,7 @@ ERRORINVERT:    '********** Change for repeat points *******************
                 VFuplim = 1.5
             Case 46 To 72
                 VFuplim = 1.4
-            Case 107 To 137
+            Case 73 To 137
                 VFuplim = 1.3
             Case 138 To 365
                 VFuplim = 1.2
