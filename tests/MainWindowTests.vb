@@ -55,4 +55,62 @@ Public Class MainWindowTests
         End Using
     End Sub
 
+
+    <Fact>
+    Public Sub SelectingAFileSetsItAndResetsThePlanOptions()
+        Dim f As New frmFixit4()
+        Dim inp As String = Path.Combine(Ui.WorkDir("net2d.inp"), "net2d.inp")
+        Ui.RunLS(f, inp)
+        f.checkSpts.Checked = True
+        f.checkdir.Checked = False
+        f.CheckLowr.Checked = False
+        Using ui As New Ui()
+            ui.Files.Enqueue(Path.Combine(Ui.WorkDir("mga.inp"), "mga.inp"))
+            Ui.Click(f.btnOpen)
+            Assert.EndsWith("mga.inp", f.InFile)
+        End Using
+        Assert.Equal("Input file selected", f.lblStatus.Text)
+        Assert.Null(f.picPlan.Image)
+        Assert.False(f.checkSpts.Checked)
+        Assert.True(f.checkdir.Checked AndAlso f.CheckLowr.Checked AndAlso f.Checkee.Checked AndAlso f.Checkout.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub AppButtonSaysToUseAnAppLine()
+        Using ui As New Ui()
+            Ui.Click(New frmFixit4().btnAppCoords)
+            Assert.Equal("this APP button is not active now, simply use an APP code line in the input file", ui.Messages.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScreenTipsTurnOnAndOffAndResizeKeepsThePanExtent()
+        Dim f As New frmFixit4()
+        Ui.Click(f.chkScrnTip)
+        Assert.Equal(f.chkScrnTip.Checked, f.ToolTip1.Active)
+        Ui.Click(f.chkScrnTip)
+        Assert.Equal(f.chkScrnTip.Checked, f.ToolTip1.Active)
+        f.Width += 100
+        Assert.Equal(CSng(f.picPlan.Width), f.Xmax)
+        Assert.Equal(CSng(f.picPlan.Height), f.Ymax)
+    End Sub
+
+    <Fact>
+    Public Sub KmlGivesLatitudesAndLongitudesWithDistanceLines()
+        Dim f As New frmFixit4()
+        f.InFile = Path.Combine(Ui.WorkDir("mga.inp"), "mga.inp")
+        Using ui As New Ui()
+            For Each answer In {"1", "MGA", "56"}
+                ui.Inputs.Enqueue(answer)
+            Next
+            Ui.Click(f.btnkml)
+            Assert.Equal(1, ui.Messages.Count)
+        End Using
+        Dim kml As String = File.ReadAllText(Path.ChangeExtension(f.InFile, ".kml"))
+        Assert.Contains("<coordinates>151.20551,-33.85926,10</coordinates>", kml)
+        Assert.Contains("<coordinates>151.20660,-33.85928,12</coordinates>", kml)
+        Assert.Contains("<coordinates>151.20683,-33.85847,16</coordinates>", kml)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(kml, "<LineString>").Count)
+    End Sub
+
 End Class

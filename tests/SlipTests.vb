@@ -10,10 +10,10 @@ Public Class SlipTests
             "COORDINATE    5     Pt5                    950.000       1950.000",
             "DIRECTION     1    5    1 212 41  59.232",
             "H DISTANCE    1    5             70.7107"}).ToArray()))
-        Dim before As Integer = Ui.Inked(f.picPlan)
+        Dim before As Long = Ui.Checksum(f.picPlan)
         Ui.Click(f.CheckLowr)
         Assert.False(f.CheckLowr.Checked)
-        Assert.NotEqual(before, Ui.Inked(f.picPlan))
+        Assert.NotEqual(before, Ui.Checksum(f.picPlan))
     End Sub
 
     <Fact>

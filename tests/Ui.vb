@@ -24,7 +24,12 @@ Friend Class Ui
     End Sub
 
     Public Shared Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {EventArgs.Empty})
+        Raise(c, "OnClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Calls the control's protected On... method, as Windows Forms does for a user.</summary>
+    Public Shared Sub Raise(ByVal c As Control, ByVal method As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
     End Sub
 
     Public Shared Function Field(ByVal o As Object, ByVal name As String) As Object
@@ -98,6 +103,17 @@ Friend Class Ui
     Public Shared Function Coord(ByVal prn As String, ByVal pt As Integer) As Double()
         Dim m = Text.RegularExpressions.Regex.Matches(prn, "^COORDINATE +" & pt & " .{19}(.*)$", Text.RegularExpressions.RegexOptions.Multiline)
         Return m(m.Count - 1).Groups(1).Value.Split(CType(Nothing, Char()), StringSplitOptions.RemoveEmptyEntries).Select(Function(v) CDbl(v)).ToArray()
+    End Function
+
+    ''' <summary>A checksum of the plan image's pixels.</summary>
+    Public Shared Function Checksum(ByVal pic As PictureBox) As Long
+        Dim b As Bitmap = CType(pic.Image, Bitmap)
+        Checksum = 0
+        For x As Integer = 0 To b.Width - 1
+            For y As Integer = 0 To b.Height - 1
+                Checksum = (Checksum * 31 + b.GetPixel(x, y).ToArgb()) Mod 1000000007
+            Next
+        Next
     End Function
 
     ''' <summary>How many pixels of the plan image are not white, every second one read.</summary>
