@@ -13,10 +13,10 @@ Friend Class Ui
     Public ReadOnly Messages As New List(Of String)
     ''' <summary>Titles of the input boxes shown, in order.</summary>
     Public ReadOnly Prompts As New List(Of String)
-    ''' <summary>Answers for input boxes (Nothing cancels), then file dialogs, then Yes/No boxes.</summary>
+    ''' <summary>Answers for input boxes (Nothing cancels), file dialogs and message box buttons (by text).</summary>
     Public ReadOnly Inputs As New Queue(Of String)
     Public ReadOnly Files As New Queue(Of String)
-    Public ReadOnly Replies As New Queue(Of DialogResult)
+    Public ReadOnly Replies As New Queue(Of String)
     Private WithEvents Ticker As New Timer With {.Interval = 30}
 
     Public Sub New()
@@ -46,9 +46,9 @@ Friend Class Ui
             Select Case f.GetType().FullName
                 Case "System.Windows.Forms.MessageBox+MessageBoxForm"
                     Messages.Add(CStr(Field(f, "msgbox_text")))
-                    Dim want As DialogResult = If(Replies.Count > 0, Replies.Dequeue(), DialogResult.None)
+                    Dim want As String = If(Replies.Count > 0, Replies.Dequeue(), Nothing)
                     For Each b As Button In CType(Field(f, "buttons"), Button())
-                        If b IsNot Nothing AndAlso (want = DialogResult.None OrElse b.DialogResult = want) Then Click(b) : Return
+                        If b IsNot Nothing AndAlso (want Is Nothing OrElse b.Text.Replace("&", "") = want) Then Click(b) : Return
                     Next
                 Case "System.Windows.Forms.CommonDialog+DialogForm"
                     Dim owner As Object = Field(f, "owner")
