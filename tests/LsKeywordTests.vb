@@ -69,9 +69,10 @@ Public Class LsKeywordTests
     End Sub
 
     <Fact>
-    Public Sub CovarianceCadDifferencesAndJoins()
+    Public Sub CovarianceCadDifferencesSubMillimetresAndJoins()
         Dim n2 As String() = Sample("net2d.inp")
-        Dim prn As String = Ui.RunLS(New frmFixit4(), Join(n2, {"COV", "CAD", "DIF", "JOIN          3    4"}))
+        Dim prn As String = Ui.RunLS(New frmFixit4(), Join(n2, {"COV", "CAD", "DIF", "SUB", "JOIN          3    4"}))
+        Assert.Matches("COORDINATE    3   H Pt3 +1119\.999[23]\d +2089\.999[78]\d ", prn)
         ' The samples' independent adjustment gives SE 1.58 mm for point 3: 1.58 squared is 2.50.
         Assert.Matches("(?m)^E   3:     2\.49\d ", prn)
         Assert.Contains("   3,      1119.9993,      2089.9998,", prn)
