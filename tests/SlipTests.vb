@@ -1,12 +1,10 @@
 ''' <summary>Four slips that gave wrong results, each through its job.</summary>
 Public Class SlipTests
 
-    Private Shared ReadOnly Net2d As String() = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "net2d.inp")).TakeWhile(Function(l) l <> "END").ToArray()
-
     <Fact>
     Public Sub LowRedundancyOptionRedrawsThePlan()
         Dim f As New frmFixit4()
-        Ui.RunLS(f, Ui.InpFile(Net2d.Concat({
+        Ui.RunLS(f, Ui.InpFile(Sample("net2d.inp").Concat({
             "COORDINATE    5     Pt5                    950.000       1950.000",
             "DIRECTION     1    5    1 212 41  59.232",
             "H DISTANCE    1    5             70.7107"}).ToArray()))
@@ -18,7 +16,7 @@ Public Class SlipTests
 
     <Fact>
     Public Sub SimulatedAzimuthIsTheFromToBearing()
-        Dim prn As String = Ui.RunLS(New frmFixit4(), Ui.InpFile(Net2d.Concat({"SIM", "AZIMUTH       1    3"}).ToArray()))
+        Dim prn As String = Ui.RunLS(New frmFixit4(), Ui.InpFile(Sample("net2d.inp").Concat({"SIM", "AZIMUTH       1    3"}).ToArray()))
         Assert.Matches("Azimuth +1 +3 +53 18 47.8", prn)
     End Sub
 

@@ -11,8 +11,6 @@ Friend Class Ui
 
     ''' <summary>Texts of the message boxes shown, in order.</summary>
     Public ReadOnly Messages As New List(Of String)
-    ''' <summary>Titles of the input boxes shown, in order.</summary>
-    Public ReadOnly Prompts As New List(Of String)
     ''' <summary>Answers for input boxes (Nothing cancels), file dialogs and message box buttons (by text).</summary>
     Public ReadOnly Inputs As New Queue(Of String)
     Public ReadOnly Files As New Queue(Of String)
@@ -56,7 +54,6 @@ Friend Class Ui
                     Click(CType(Field(owner, "openSaveButton"), Control))
                     Return
                 Case "System.Windows.Forms.Form"
-                    Prompts.Add(f.Text)
                     Dim answer As String = Inputs.Dequeue()
                     For Each c As Control In f.Controls
                         If TypeOf c Is TextBox AndAlso answer IsNot Nothing Then c.Text = answer
