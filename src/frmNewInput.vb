@@ -257,7 +257,7 @@ Public Class frmNewInput
         sdEPP = CDbl(InputBox("Default Standard Deviations of RTK Eastings (EPP) in mm", "sd EPP?", "20"))
         sdNPP = CDbl(InputBox("Default Standard Deviations of RTK Northings (NPP) in mm", "sd NPP?", "20"))
         sdHPP = CDbl(InputBox("Default Standard Deviations of RTK Heights (HPP) in mm", "sd HPP?", "30"))
-        txtNOut.Text &= "Default standard deviations for EPP NPP HPP are: " & FN(sdEPP, 8, 1) & FN(sdNPP, 8, 1) & FN(sdHPP, 8, 1) & " mm" & Chr(13) & Chr(10)
+        txtNOut.Text &= "COMMENT   Default standard deviations for EPP NPP HPP are: " & FN(sdEPP, 8, 1) & FN(sdNPP, 8, 1) & FN(sdHPP, 8, 1) & " mm" & Chr(13) & Chr(10)
         ' The comment headers go before the data so that the column markers sit above the lines
         ' they describe.
         txtNOut.Text &= "COMMENT    <pt> ENH <point name   > <E m         > <N m         > <H m         >" & Chr(13) & Chr(10)

@@ -93,6 +93,10 @@ Public Class NewInputTests
             "HPP          12                  50.000       30.0",
             "COORDINATE   13     B                     1100.000       2000.000         52.000"}, lines.Skip(4).Take(5).ToArray())
         Assert.Equal(12, lines.Length)
+        Using ui As New Ui()
+            Ui.RunLS(New frmFixit4(), Join({"TITLE     rtk", Coords(0)}, lines, {"H DISTANCE   12   13            100.0000"}), ui)
+            Assert.DoesNotContain(ui.Messages, Function(m) m.Contains("unknown or incorrect keyword"))
+        End Using
     End Sub
 
     <Fact>
