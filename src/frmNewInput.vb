@@ -86,13 +86,12 @@ Public Class frmNewInput
     Private Sub btnDSD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDSD.Click
         'This is the single line of default standard deviations
         Dim ddis, ddir, dcen, dhsd, dppm As Single
-        ' An empty box gives 0. Non-numeric text makes CSng throw, because there is no IsNumeric
-        ' check here.
-        If txtdis.Text <> Nothing Then ddis = CSng(txtdis.Text)
-        If txtppm.Text <> Nothing Then dppm = CSng(txtppm.Text)
-        If txtdir.Text <> Nothing Then ddir = CSng(txtdir.Text)
-        If txtcen.Text <> Nothing Then dcen = CSng(txtcen.Text)
-        If txthsd.Text <> Nothing Then dhsd = CSng(txthsd.Text)
+        ' An empty or non-numeric box gives 0, as in the other Add buttons.
+        If txtdis.Text <> Nothing And IsNumeric(txtdis.Text) Then ddis = CSng(txtdis.Text)
+        If txtppm.Text <> Nothing And IsNumeric(txtppm.Text) Then dppm = CSng(txtppm.Text)
+        If txtdir.Text <> Nothing And IsNumeric(txtdir.Text) Then ddir = CSng(txtdir.Text)
+        If txtcen.Text <> Nothing And IsNumeric(txtcen.Text) Then dcen = CSng(txtcen.Text)
+        If txthsd.Text <> Nothing And IsNumeric(txthsd.Text) Then dhsd = CSng(txthsd.Text)
 
         'this makes sure the DSD comment stays with the data lines
         txtNOut.Text &= "COMMENT          Dis       ppm       Dir      cent      H " & Chr(13) & Chr(10)
@@ -244,7 +243,7 @@ Public Class frmNewInput
         Dim sdEPP, sdNPP, sdHPP As Double
         Dim blah As Integer
 
-        OpenRTKFileDialog1.ShowDialog()
+        If OpenRTKFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         RTKFile = OpenRTKFileDialog1.FileName
         'this opens the input file stream for reading
         RTKstream = New System.IO.StreamReader(RTKFile)
@@ -274,6 +273,7 @@ Public Class frmNewInput
             'Tests if end of File
             If Line Is Nothing Then
                 EOSEPP = True
+                Exit While
             End If
             DataLine = Split(Line, ",")
 
@@ -305,6 +305,8 @@ Public Class frmNewInput
         RTKstream.Dispose()
         Exit Sub
 Errhand:
+        RTKstream.Close()
+        MsgBox("problem with RTK file reading at line: " & Line)
     End Sub
 
     Private Sub btnComHead_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnComHead.Click
@@ -339,7 +341,7 @@ Errhand:
         Dim SDMult, RtoD As Double
 
         Dim SokMan As Integer '1 = Dir/H Dist, 2= Dir/H Dist/deltaH, 3 = Dir/ZA/S Dist
-        OpenSokFileDialog1.ShowDialog()
+        If OpenSokFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         SokFile = OpenSokFileDialog1.FileName
         'this opens the input file stream for reading
         Sokstream = New System.IO.StreamReader(SokFile)
@@ -505,6 +507,7 @@ Errhand:
         Sokstream.Dispose()
         Exit Sub
 Errhand:
+        Sokstream.Close()
         MsgBox("problem with Sok file reading at point " & iline)
     End Sub
 
@@ -527,7 +530,7 @@ Errhand:
         Dim SDMult, RtoD As Double
 
         Dim FOIFMan As Integer '1 = Dir/H Dist, 2= Dir/H Dist/deltaH, 3 = Dir/ZA/S Dist
-        OpenFOIFDialog1.ShowDialog()
+        If OpenFOIFDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         FOIFFile = OpenFOIFDialog1.FileName
         'this opens the input file stream for reading
         FOIFstream = New System.IO.StreamReader(FOIFFile)
@@ -679,6 +682,7 @@ Errhand:
         FOIFstream.Dispose()
         Exit Sub
 Errhand:
+        FOIFstream.Close()
         MsgBox("problem with FOIF file reading at point " & iline)
     End Sub
 End Class

@@ -123,4 +123,30 @@ Public Class NewInputTests
             "S DISTANCE                      100.000               1.500     1.600 ID2"}, lines.Skip(2).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub CancelReadsNothingAndBadInputIsZeroOrReported()
+        Dim n As New frmNewInput()
+        n.Show()
+        Using ui As New Ui()
+            For Each button In {"btnRTKread", "btnSokread", "btnFOIFread"}
+                ui.Files.Enqueue(Nothing)
+                Ui.Click(CType(Ui.Field(n, "_" & button), Control))
+            Next
+            Assert.Empty(ui.Messages)
+            Dim data As String = Path.Combine(Ui.WorkDir(), "raw.txt")
+            File.WriteAllText(data, "12,1000.000,2000.000,50.000" & vbLf & "B,1100.000,abc,52.000" & vbLf)
+            ui.Files.Enqueue(data)
+            For Each answer In {"20", "25", "30"}
+                ui.Inputs.Enqueue(answer)
+            Next
+            Ui.Click(CType(Ui.Field(n, "_btnRTKread"), Control))
+            Assert.Equal("problem with RTK file reading at line: B,1100.000,abc,52.000", ui.Messages.Single())
+        End Using
+        ' A box that holds no number gives 0, as in the other Add buttons.
+        n.txtdis.Text = "two" : n.txtppm.Text = "2" : n.txtdir.Text = "3" : n.txtcen.Text = "1" : n.txthsd.Text = "3"
+        Ui.Click(n.btnDSD)
+        Assert.EndsWith("DSD              0.0       2.0       3.0       1.0       3.0" & vbCrLf, n.txtNOut.Text)
+        n.Close()
+    End Sub
+
 End Class

@@ -11,7 +11,7 @@ Friend Class Ui
 
     ''' <summary>Texts of the message boxes shown, in order.</summary>
     Public ReadOnly Messages As New List(Of String)
-    ''' <summary>Answers for input boxes (Nothing cancels), file dialogs and message box buttons (by text).</summary>
+    ''' <summary>Answers for input boxes and file dialogs (Nothing cancels) and message box buttons (by text).</summary>
     Public ReadOnly Inputs As New Queue(Of String)
     Public ReadOnly Files As New Queue(Of String)
     Public ReadOnly Replies As New Queue(Of String)
@@ -50,7 +50,9 @@ Friend Class Ui
                     Next
                 Case "System.Windows.Forms.CommonDialog+DialogForm"
                     Dim owner As Object = Field(f, "owner")
-                    CType(Field(owner, "fileNameComboBox"), Control).Text = Files.Dequeue()
+                    Dim answer As String = Files.Dequeue()
+                    If answer Is Nothing Then f.DialogResult = DialogResult.Cancel : Return
+                    CType(Field(owner, "fileNameComboBox"), Control).Text = answer
                     Click(CType(Field(owner, "openSaveButton"), Control))
                     Return
                 Case "System.Windows.Forms.Form"
