@@ -149,6 +149,9 @@ ByVal Y() As Single, ByVal mmtopixel As Single, ByRef numPLines As Integer, ByRe
                 ' kept.
                 If theta > 180 Then theta = theta - 180
             End If
+            ' With no covariance and the larger variance in east, that vector is zero, so the
+            ' major axis is set east.
+            If qen = 0 And qee > qnn Then theta = 90
 
             If opt2D.Checked Then
                 If sigmahtmp < 100.0 Then       'OK to work in mm
@@ -207,7 +210,7 @@ ByVal Y() As Single, ByVal mmtopixel As Single, ByRef numPLines As Integer, ByRe
         End If
 
         'draw a plan line for height difference if its less than 1 dm
-        If opt1D.Checked And dH < 0.1 Then
+        If opt1D.Checked And Math.Abs(dH) < 0.1 Then
             ' numPLines is incremented before storing, so entries start at index 1. The caller's
             ' array must reach the final count.
             numPLines += 1
@@ -276,7 +279,8 @@ ByVal Y() As Single, ByVal mmtopixel As Single, ByRef numPLines As Integer, ByRe
 
             c = Cos(brg * degfact)
             b = Sin(brg * degfact)
-            mult = Maj * Min / Sqrt((Maj * b) ^ 2 + (Min * c) ^ 2)
+            ' The first point, at angle 0 from the major axis, lies at radius Maj.
+            mult = Maj
             'find coords of first point and save it
             x2 = Xcent + mult * b
             y2 = Ycent - mult * c

@@ -52,6 +52,7 @@ Partial Public Class frmFixit4
         ZApen.DashPattern = New Single() {12, 12}
         ZApen.EndCap = LineCap.ArrowAnchor
         Dim imgPlan As Bitmap = New Bitmap(picPlan.Width, picPlan.Height)
+        If picPlan.Image IsNot Nothing Then picPlan.Image.Dispose()
         picPlan.Image = imgPlan
         Dim g As Graphics = Graphics.FromImage(imgPlan)
         g.SmoothingMode = SmoothingMode.AntiAlias
@@ -212,6 +213,7 @@ Partial Public Class frmFixit4
             imgPlan.Save(JPGFile, ImageFormat.Jpeg)
         End If
         g.Dispose()
+        Azipen.Dispose() : AQVpen.Dispose() : HARVpen.Dispose() : MAXpen.Dispose() : ZApen.Dispose() : Font18.Dispose()
         Cursor = Cursors.Default
 
 
@@ -219,6 +221,7 @@ Partial Public Class frmFixit4
 ' picPlan already holds imgPlan, so whatever was drawn before the failing record stays as its
 ' image.
 pcout:
+        If g IsNot Nothing Then g.Dispose()
 
         If numPLines >= maxnumplanlines Then
             MessageBox.Show("Too many plan lines. " & vbNewLine & _

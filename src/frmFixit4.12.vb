@@ -320,8 +320,9 @@ skip2:
 270:
         L1_Test = True
         If L1_Test Then
-            ' This takes the largest nonnegative marginal cost among the remaining columns, all of
-            ' which now carry residual labels.
+            ' This takes the largest marginal cost among the remaining columns, all of which now
+            ' carry residual labels. A cost of -2 or less counts as -cost - 2, the cost of the
+            ' column with its sign turned.
             L1_PIVOT = -L1_Big
             For L1_J = L1_L To L1_N
                 L1_Z = L1_A(L1_M + 1, L1_J)
@@ -333,7 +334,10 @@ skip2:
                 Else
                     If L1_Z <= -2 Then
                         L1_Z = -L1_Z - 2
-
+                        If L1_Z > L1_PIVOT Then
+                            L1_PIVOT = L1_Z
+                            L1_K = L1_J
+                        End If
                     End If
                 End If
             Next L1_J
@@ -525,6 +529,7 @@ ErrorHandler:
         rePlot()
         Exit Sub
 ErrorHandler:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in Zoom subroutine!  Ask Selrora for help")
         Exit Sub
 
@@ -591,6 +596,7 @@ ErrorHandler:
         rePlot()
         Exit Sub
 ErrorHandler:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in Zoom subroutine!  Ask Selrora for help")
         Exit Sub
     End Sub
@@ -651,6 +657,7 @@ ErrorHandler:
         rePlot()
         Exit Sub
 ErrorHandler:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in PanR subroutine!  Ask Selrora for help")
         Exit Sub
     End Sub

@@ -56,6 +56,7 @@ Partial Public Class frmFixit4
         rePlot()
         Exit Sub
 1000:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in PanL subroutine!  Ask Morgan for help")
     End Sub
 
@@ -101,6 +102,7 @@ Partial Public Class frmFixit4
         rePlot()
         Exit Sub
 1000:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in PanU subroutine!  Ask Morgan for help")
     End Sub
 
@@ -146,6 +148,7 @@ Partial Public Class frmFixit4
         rePlot()
         Exit Sub
 1000:
+        Me.Cursor = Cursors.Default
         MsgBox("Problem in PanD subroutine!  Ask Morgan for help")
     End Sub
 

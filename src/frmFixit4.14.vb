@@ -16,6 +16,7 @@ Partial Public Class frmFixit4
         Dim EP(1000), NP(1000), ELht(1000), LatP(1000), LonP(1000) As Double
         Dim Lastpt As String
         Dim Ellipsoid As String
+        Dim instream2 As StreamReader
 
         ' ***********************  INP to KML file  *********************
 
@@ -124,11 +125,12 @@ Partial Public Class frmFixit4
                 If NumPts > 1000 Then
                     MessageBox.Show("TOO MANY POINTS for this program" + vbCrLf & Lastpt, "Problem:", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     instream.Close()
+                    GPX.Close()
                     Exit Sub
                 End If
                 If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    instream.Close() : Exit Sub
+                    instream.Close() : GPX.Close() : Exit Sub
                 End If
                 ' EPntNo is Short, so a point number above 32767 raises an overflow and jumps to
                 ' ErrorHandler.
@@ -140,7 +142,7 @@ Partial Public Class frmFixit4
                 Next I
                 ' Fixed columns: point number 11-15, blank 16, header 17-19, flag 20, name 21-35,
                 ' blank 36, East 37-50, blank 51, North 52-65, height from 67.
-                If Mid(Lastpt, 16, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 16 should be blank") : instream.Close() : Exit Sub
+                If Mid(Lastpt, 16, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 16 should be blank") : instream.Close() : GPX.Close() : Exit Sub
                 HasHead = False
                 SDF = False
                 If Mid(Lastpt, 17, 3) <> "   " Then HasHead = True
@@ -152,12 +154,12 @@ Partial Public Class frmFixit4
                 ' written.
                 If InStr(Pntk(NumPts), "&") > 0 Then MessageBox.Show("Point name " & Pntk(NumPts) & "contains an invalid & character for kml use, remove the & symbol")
                 Pntk(NumPts) = Trim(Pntk(NumPts))
-                If Len(Lastpt) < 36 Then MessageBox.Show("Coordinate values are blank. " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream.Close() : Exit Sub
-                If Mid(Lastpt, 36, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 36 should be blank") : instream.Close() : Exit Sub
+                If Len(Lastpt) < 36 Then MessageBox.Show("Coordinate values are blank. " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream.Close() : GPX.Close() : Exit Sub
+                If Mid(Lastpt, 36, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 36 should be blank") : instream.Close() : GPX.Close() : Exit Sub
                 ' The string field is converted to a number before EShift is added, giving a
                 ' numeric sum, e.g. "  350000.000" + 10 = 350010.
                 If Mid(Lastpt, 37, 14) <> "              " Then EP(NumPts) = Mid(Lastpt, 37, 14) + EShift
-                If Mid(Lastpt, 51, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 51 should be blank") : instream.Close() : Exit Sub
+                If Mid(Lastpt, 51, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 51 should be blank") : instream.Close() : GPX.Close() : Exit Sub
                 If Mid(Lastpt, 52, 14) <> "              " Then NP(NumPts) = Mid(Lastpt, 52, 14) + NShift
                 ' If either East or North is blank, both become 0, which keeps the point out of
                 ' the to_geo conversion and off the map.
@@ -173,6 +175,7 @@ Partial Public Class frmFixit4
                 '   if the East is greater than 200000 then
                 '   need to convert to Lat and longi for writing to KML file
 
+                Lati = 0 : Longi = 0
                 If EP(NumPts) > 200000 Then to_geo(Lati, Longi, MLine, Ellipsoid, EP(NumPts), NP(NumPts))
 
                 '*************************************************************
@@ -238,7 +241,7 @@ Partial Public Class frmFixit4
             GPX.WriteLine("<Folder>" & vbCrLf & "<name>Distance Lines</name>" & vbCrLf)
             ' A second reader rescans the file from the start, because the first one has already
             ' been closed.
-            Dim instream2 As New StreamReader(InFile)
+            instream2 = New StreamReader(InFile)
             DistOnly = True
             FileDone = False
 
@@ -255,19 +258,20 @@ Partial Public Class frmFixit4
                 If keyword = "H D" Or keyword = "S D" Then
                     If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
                         MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        instream2.Close() : Exit Sub
+                        instream2.Close() : GPX.Close() : Exit Sub
                     End If
                     ' The to-point number sits in columns 16-20, next to the from-point in 11-15.
                     If IsNumeric(Mid(Lastpt, 16, 5)) = False Then
                         MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 16, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         instream2.Close()
+                        GPX.Close()
                         Exit Sub
                     End If
                     temp1 = Mid(Lastpt, 11, 5)
                     temp2 = Mid(Lastpt, 16, 5)
                     ' Identical from and to points would draw a zero-length line, so the export
                     ' stops here.
-                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : Exit Sub
+                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : GPX.Close() : Exit Sub
                     LineNum = LineNum + 1
                     I = IntN(EPntNo, temp1, NumPts)
                     ITo = IntN(EPntNo, temp2, NumPts)
@@ -289,7 +293,7 @@ Partial Public Class frmFixit4
             'Re read the input file to draw the obs rays for all observations
 
             GPX.WriteLine("<Folder>" & vbCrLf & "<name>Observed Lines</name>" & vbCrLf)
-            Dim instream2 As New StreamReader(InFile)
+            instream2 = New StreamReader(InFile)
             DistO2 = True
             FileDone = False
 
@@ -307,16 +311,17 @@ Partial Public Class frmFixit4
                 keyword = "H D" Or keyword = "HOR" Or keyword = "S D" Or keyword = "PBG" Then
                     If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
                         MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        instream2.Close() : Exit Sub
+                        instream2.Close() : GPX.Close() : Exit Sub
                     End If
                     If IsNumeric(Mid(Lastpt, 16, 5)) = False Then
                         MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 16, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         instream2.Close()
+                        GPX.Close()
                         Exit Sub
                     End If
                     temp1 = Mid(Lastpt, 11, 5)
                     temp2 = Mid(Lastpt, 16, 5)
-                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : Exit Sub
+                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : GPX.Close() : Exit Sub
                     LineNum = LineNum + 1
                     I = IntN(EPntNo, temp1, NumPts)
                     ITo = IntN(EPntNo, temp2, NumPts)
@@ -361,8 +366,9 @@ ErrorHandler:
         MessageBox.Show("Possible error in input file or error with parameters or datum" & vbCrLf & "Current input file line: " & vbCrLf & Lastpt & vbCrLf & "If you can find no errors in input file close FIXIT and try again" & vbCrLf & "Perhaps try SIM mode, or seek help :-) ", "LS sub error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         If Roff Then instream.Close()
         If Roff Then instream.Dispose()
-        GPX.Close()
-        GPX.Dispose()
+        If GPX IsNot Nothing Then GPX.Close()
+        If GPX IsNot Nothing Then GPX.Dispose()
+        If instream2 IsNot Nothing Then instream2.Close()
         Exit Sub
     End Sub
 

@@ -78,8 +78,8 @@ Partial Public Class frmFixit4
         ' east is ByVal, so the caller's value is unchanged.
         east = east - e
         fn = (north - f) * Math.PI / (h * g * 180)
-        ' These series constants do not depend on j, so every Mapsystem uses the same ones.
-        fn = fn + (0.00251882659675815 * Math.Sin(2 * fn)) + (3.7009490719639E-06 * Math.Sin(4 * fn)) + (7.44781387721084E-09 * Math.Sin(6 * fn)) + (1.7036E-11 * Math.Sin(8 * fn))
+        ' The footpoint series constants are taken from j, the n of the chosen ellipsoid.
+        fn = fn + ((3 * j / 2 - 27 * j ^ 3 / 32) * Math.Sin(2 * fn)) + ((21 * j * j / 16 - 55 * j ^ 4 / 32) * Math.Sin(4 * fn)) + (151 * j ^ 3 / 96 * Math.Sin(6 * fn)) + (1097 * j ^ 4 / 512 * Math.Sin(8 * fn))
         l = a / (Math.Sqrt(1 - c * Math.Sin(fn) * Math.Sin(fn)))
         fe = a * (1 - c) / (1 - c * Math.Sin(fn) * Math.Sin(fn)) ^ 1.5
         m = l / fe

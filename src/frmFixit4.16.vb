@@ -83,12 +83,13 @@ Partial Public Class frmFixit4
                     MessageBox.Show("TOO MANY POINTS for this program" & vbCrLf & Line, "Problem:",
                   MessageBoxButtons.OK, MessageBoxIcon.Error)
                     InputFile.Close()
+                    outputfile.Close()
                     Exit Sub
                 End If
                 If IsNumeric(Mid(Line, 11, 5)) = False Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Line, 11, 5) &
                     vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    InputFile.Close() : Exit Sub
+                    InputFile.Close() : outputfile.Close() : Exit Sub
                 End If
                 PointNumber(NumPnts) = CShort(Mid(Line, 11, 5))
                 DoTitle(NumPnts) = Mid(Line, 17, 3)
@@ -155,18 +156,19 @@ Partial Public Class frmFixit4
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Line, 11, 5) &
                     vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     InputFile.Close()
+                    outputfile.Close()
                     Exit Sub
                 End If
                 If IsNumeric(Mid(Line, 16, 5)) = False Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Line, 16, 5) &
                     vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    InputFile.Close() : Exit Sub
+                    InputFile.Close() : outputfile.Close() : Exit Sub
                 End If
                 NewP = CShort(Mid(Line, 11, 5))
                 OldP = CShort(Mid(Line, 16, 5))
                 If NewP = OldP Then
                     MessageBox.Show(" From and To are the same point ! " & vbCrLf & Line, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    InputFile.Close() : Exit Sub
+                    InputFile.Close() : outputfile.Close() : Exit Sub
                 End If
                 ' A result of 0 is taken as not found. The point is then appended with zero
                 ' coordinates and no title, so it is solved for.
@@ -202,7 +204,7 @@ Partial Public Class frmFixit4
                 If Arc = 0 Then Arc = 1
                 If Arc < 1 Or Arc > 25 Then MessageBox.Show(" ARCs must be between 1 and 25: " & vbCrLf &
                 "Line: " & Line & vbCrLf & "Arc: " & Mid(Line, 21, 5), "Error",
-                MessageBoxButtons.OK, MessageBoxIcon.Error) : Exit Sub
+                MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : outputfile.Close() : Exit Sub
                 ' One orientation parameter is created per pair of arc and instrument point, on
                 ' its first occurrence. Later directions from the same set-up share it. For
                 ' example, point 2 on arc 1 and then on arc 2 gives parameters 1 and 2.
@@ -216,7 +218,7 @@ Partial Public Class frmFixit4
                 TBS(NOPT) = Arc
                 ''' the direction observed is read from the input file and converted into radians in DoL()
                 If Mid(Line, 26, 1) <> " " Or Mid(Line, 30, 1) <> " " Or Mid(Line, 33, 1) <> " " Then
-                    MessageBox.Show("Columns 26, 30 and 33 in direction obs should be blank, check the formatting of line " & vbCrLf & Line, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : Exit Sub
+                    MessageBox.Show("Columns 26, 30 and 33 in direction obs should be blank, check the formatting of line " & vbCrLf & Line, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : outputfile.Close() : Exit Sub
                 End If
                 If IsNumeric(Mid(Line, 27, 3)) = False Then
                     MessageBox.Show(" DIR deg should be a number " & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -226,12 +228,12 @@ Partial Public Class frmFixit4
                     MessageBox.Show(" DIR min should be a number " & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
                 MinA = CShort(Mid(Line, 31, 2))
-                If MinA >= 60 Then MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : Exit Sub
+                If MinA >= 60 Then MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : outputfile.Close() : Exit Sub
                 If IsNumeric(Mid(Line, 34, 7)) = False Then
                     MessageBox.Show(" DIR Seconds should be a number " & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
                 Secs = CDbl(Mid(Line, 34, 7))
-                If Secs >= 60 Then MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : Exit Sub
+                If Secs >= 60 Then MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & Line, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : InputFile.Close() : outputfile.Close() : Exit Sub
                 ' Degrees, minutes and seconds become decimal degrees, then radians. For example,
                 ' 30 15 36 gives 30.26 degrees, or about 0.52814 rad.
                 DoL(NOPT) = (dirA + (MinA / 60) + (Secs / 3600)) * D1
@@ -247,22 +249,27 @@ Partial Public Class frmFixit4
                 ' The distance is in columns 26-40 and its ends are in columns 11-15 and 16-20, as
                 ' for directions.
                 OBS(NumDis) = CDbl(Mid(Line, 26, 15))
-                NewP = CShort(Mid(Line, 11, 5))
-                OldP = CShort(Mid(Line, 16, 5)) ' Need these 2 points stored in SimFrom() and SimTo()
-                SimFrom(NumDis) = IntN(PointNumber, NewP, NumPnts)
-                SimTo(NumDis) = IntN(PointNumber, OldP, NumPnts)
-                ' An end met in neither coordinates nor directions gets index 0. A line at the
-                ' mean coordinates is written for it instead.
-                If SimFrom(NumDis) = 0 Then
-                    outputfile.WriteLine(vbCrLf & "COMMENT" & "   CANNOT SOLVE FOR " & NewP & " NO DIRECTIONS FOR IT, Mean of given coords used")
-                    outputfile.WriteLine(vbCrLf & "COORDINATE" & FN(NewP, 5, 0) & "                   " & FN(AvX, 14, 3) & FN(AvY, 14, 3) & FN(AvH, 14, 3))
-                End If
-                If SimTo(NumDis) = 0 Then
-                    outputfile.WriteLine(vbCrLf & "COMMENT" & "   CANNOT SOLVE FOR " & OldP & " NO DIRECTIONS FOR IT, Mean of given coords used")
-                    outputfile.WriteLine(vbCrLf & "COORDINATE" & FN(OldP, 5, 0) & "                   " & FN(AvX, 14, 3) & FN(AvY, 14, 3) & FN(AvH, 14, 3))
-                End If
+                ' The point numbers are kept here and turned into indices after the last
+                ' direction line, which may name a new point after this line.
+                SimFrom(NumDis) = CShort(Mid(Line, 11, 5))
+                SimTo(NumDis) = CShort(Mid(Line, 16, 5)) ' Need these 2 points stored in SimFrom() and SimTo()
             End If
         End While
+        For I = 1 To NumDis
+            NewP = SimFrom(I) : OldP = SimTo(I)
+            SimFrom(I) = IntN(PointNumber, NewP, NumPnts)
+            SimTo(I) = IntN(PointNumber, OldP, NumPnts)
+            ' An end met in neither coordinates nor directions gets index 0. A line at the
+            ' mean coordinates is written for it instead.
+            If SimFrom(I) = 0 Then
+                outputfile.WriteLine(vbCrLf & "COMMENT" & "   CANNOT SOLVE FOR " & NewP & " NO DIRECTIONS FOR IT, Mean of given coords used")
+                outputfile.WriteLine(vbCrLf & "COORDINATE" & FN(NewP, 5, 0) & "                   " & FN(AvX, 14, 3) & FN(AvY, 14, 3) & FN(AvH, 14, 3))
+            End If
+            If SimTo(I) = 0 Then
+                outputfile.WriteLine(vbCrLf & "COMMENT" & "   CANNOT SOLVE FOR " & OldP & " NO DIRECTIONS FOR IT, Mean of given coords used")
+                outputfile.WriteLine(vbCrLf & "COORDINATE" & FN(OldP, 5, 0) & "                   " & FN(AvX, 14, 3) & FN(AvY, 14, 3) & FN(AvH, 14, 3))
+            End If
+        Next I
 
         lblStatus.Text = lblStatus.Text & vbCrLf & (NumDis + NOPT) & " obs read"
         outputfile.WriteLine(NumDis & " distances read " & NOPT & " direction obs read")
@@ -469,8 +476,10 @@ Partial Public Class frmFixit4
 
         Exit Sub
 ENDEROS:
-        ' The output file is closed on any error so the partial report is flushed.
-        outputfile.Close() : outputfile.Dispose()
+        ' The output file is closed on any error so the partial report is flushed. Either file
+        ' is Nothing when opening it failed.
+        If outputfile IsNot Nothing Then outputfile.Close() : outputfile.Dispose()
+        If InputFile IsNot Nothing Then InputFile.Close()
 
         MessageBox.Show(" Problem encountered in App sub ")
 

@@ -73,7 +73,8 @@ Partial Public Class frmFixit4
 
     Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
 
-        ofdOpenFiles.ShowDialog()
+        ' Cancel keeps the current file, plot and options.
+        If ofdOpenFiles.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 		InFile = ofdOpenFiles.FileName
 		' Clear the previous plot and labels so nothing from an earlier file stays on screen.
 		picPlan.Image = Nothing

@@ -113,9 +113,9 @@ Partial Public Class frmFixit4
         Dim obsTo(750) As Short
         ReDim obsBack(750)
         ReDim heightObsCount(200)
-        ' Indexed by arc (1-25) and internal point; the value is the orientation parameter
-        ' number, or 0 if none has been assigned yet.
-        ReDim orientParam(25, 200)
+        ' Indexed by arc (1-25), or plan number (0-100) in column 1, and internal point; the
+        ' value is the orientation parameter number, or 0 if none has been assigned yet.
+        ReDim orientParam(100, 200)
         ReDim obsArc(750)
         ReDim dirCount(200)
         ReDim eastings(200)
@@ -128,11 +128,11 @@ Partial Public Class frmFixit4
         ReDim dpMatrix(400, 400)
         ReDim covMatrix(400, 400)
         ReDim eeVector(400)
-        ReDim orientValues(25, 200)
+        ReDim orientValues(100, 200)
         ReDim agVector(400)
         ReDim bMatrix(752, 402)
         ReDim mVector(750)
-        ReDim orientFlags(25, 200)
+        ReDim orientFlags(100, 200)
         ReDim plotPoint(200)
         ReDim fixedE(200)
         ReDim fixedN(200)
@@ -231,7 +231,7 @@ Partial Public Class frmFixit4
             ' Comment lines may hold any symbols
             If code <> "COM" Then
                 For idx = 1 To 100
-                    If idx < Len(lineText) Then
+                    If idx <= Len(lineText) Then
                         ' Characters below 32 (control characters such as TAB) or above 122
                         ' ('z') are flagged. warnedFormat is shared by every format check in
                         ' this method, so once any format warning has been shown, all checks
@@ -251,7 +251,7 @@ Partial Public Class frmFixit4
             code = "EIG" Or code = "SIM" Or code = "RED" Or code = "COV" Or code = "TIT" Or
             code = "PLA" Or code = "COM" Or code = "PBG" Or code = "GSF" Or code = "HOR" Or
             code = "DIF" Or code = "END" Or code = "AZI" Or code = "JOI" Or code = "EDM" Or code = "L1R" Or
-            code = "MIS" Or code = "CAD" Or code = "APP" Or code = "SUB" Or lineText = "" Then
+            code = "MIS" Or code = "CAD" Or code = "APP" Or code = "SUB" Or code = "SLO" Or lineText = "" Then
             Else
                 If Not warnedFormat Then MessageBox.Show(lineText & vbCrLf & "Contains an unknown or incorrect keyword" & vbCrLf & "Keywords occupy the first 10 columns, do not start rest of line before col 11" & vbCrLf & vbCrLf & "Check the input file for similar errors in other lines")
                 warnedFormat = True ' We warn the user about this type of error only once.
@@ -473,11 +473,13 @@ Partial Public Class frmFixit4
                 If nPts > 200 Then
                     MessageBox.Show("TOO MANY POINTS for this program" & vbCrLf & lineText, "Problem:", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 If Not IsNumeric(Mid(lineText, 11, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 11, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ptNum(nPts) = CShort(Mid(lineText, 11, 5))       'Point number read from input file
@@ -497,6 +499,7 @@ Partial Public Class frmFixit4
                 If Mid(lineText, 16, 1) <> " " Then
                     MessageBox.Show(lineText & "Probable error in this line, column 16 should be blank")
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' E, N and H fix letters are accepted in any of columns 17-19, in either case.
@@ -524,6 +527,7 @@ Partial Public Class frmFixit4
                 If Len(lineText) < 36 Then
                     MessageBox.Show("Coordinate values are blank. " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' Columns 16, 36 and 51 separate the fields: E in 37-50, N in 52-65, H in
@@ -532,6 +536,7 @@ Partial Public Class frmFixit4
                     warnedFormat = True
                     MessageBox.Show(lineText & "Probable error in this line, column 36 should be blank")
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' A blank field leaves 0; the next check rejects a blank E or N except in 1D.
@@ -540,12 +545,14 @@ Partial Public Class frmFixit4
                     warnedFormat = True
                     MessageBox.Show(lineText & "Probable error in this line, column 51 should be blank")
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 If Mid(lineText, 52, 14) <> "              " Then northings(nPts) = CDbl(Mid(lineText, 52, 14))
                 If (Mid(lineText, 37, 14) = "              " Or Mid(lineText, 52, 14) = "              ") And Not opt1D.Checked Then
                     MessageBox.Show("E or N coordinate is blank/empty " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     coordReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' Heights are read only when the line reaches column 67; otherwise the height
@@ -740,15 +747,17 @@ Partial Public Class frmFixit4
             End If
             '
             'Find lines where first and next points exist in coord list
-            If code = "DIR" Or code = "ANG" Or code = "ZA " Or code = "ZEN" Or code = "AZI" Or code = "HEI" Or code = "H D" Or code = "HOR" Or code = "S D" Or code = "PBG" Then
+            If code = "DIR" Or code = "ANG" Or code = "ZA " Or code = "ZEN" Or code = "AZI" Or code = "HEI" Or code = "H D" Or code = "HOR" Or code = "S D" Or code = "SLO" Or code = "PBG" Then
                 If Not IsNumeric(Mid(lineText, 11, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 11, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 If Not IsNumeric(Mid(lineText, 16, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 16, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' Columns 11-15 hold the from point and 16-20 the to point. Angles use 11-15
@@ -764,6 +773,7 @@ Partial Public Class frmFixit4
                 If fromPtNum = toPtNum Then
                     MessageBox.Show(" From and To are the same point ! " & vbCrLf & lineText, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 nObs = nObs + 1
@@ -771,6 +781,7 @@ Partial Public Class frmFixit4
                 If nObs > 750 Then
                     MessageBox.Show("TOO MANY OBSERVATIONS for this program: " & nObs & vbCrLf & lineText, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 obsFrom(nObs) = IntN(ptNum, fromPtNum, nPts)   'Internal point numbers
@@ -782,8 +793,8 @@ Partial Public Class frmFixit4
                     nObs = nObs - 1
                     code = "DNU" 'Do not use this observation.
                 End If
-                obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
-                obsCount(obsTo(nObs)) = obsCount(obsTo(nObs)) + 1
+                If code <> "DNU" Then obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
+                If code <> "DNU" Then obsCount(obsTo(nObs)) = obsCount(obsTo(nObs)) + 1
                 fromX = plotX(obsFrom(nObs))
                 fromY = plotY(obsFrom(nObs))
                 toX = plotX(obsTo(nObs))
@@ -795,13 +806,14 @@ Partial Public Class frmFixit4
                 ' Counted per point occupied; a single direction from a point is rejected
                 ' after the pass.
                 dirCount(obsFrom(nObs)) = dirCount(obsFrom(nObs)) + 1
-                ' A blank or missing arc field means arc 1. Arcs are limited to 1-25 by the
-                ' first dimension of orientParam.
+                ' A blank or missing arc field means arc 1. Arcs are limited to 1-25.
                 If Len(lineText) < 21 Then arcNum = 1
                 If Len(lineText) > 21 And Mid(lineText, 21, 5) = "     " Then arcNum = 1
                 If Len(lineText) > 21 And Mid(lineText, 21, 5) <> "     " Then arcNum = CShort(Mid(lineText, 21, 5))
                 If arcNum < 1 Or arcNum > 25 Then
                     MessageBox.Show(" ARCs must be between 1 and 25: " & vbCrLf & "Line: " & lineText & vbCrLf & "Arc: " & Mid(lineText, 21, 5), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 If StaffV Then
@@ -822,6 +834,7 @@ Partial Public Class frmFixit4
                         warnedSameCoords = True ' So we only warn the user once
                         horDistSq = 1
                     End If
+                    If horDistSq = 0 Then horDistSq = 1
                     If horDistSq > 0 And horDistSq <= 1 And Not warnedSameCoords And centringSd <> 0 Then
                         MessageBox.Show("Two points have starting coordinates that are very close: " & CStr(fromPtNum) & " and " & CStr(toPtNum) & vbCrLf & "That might cause standard deviation of direction observation to be very large if the coordinates are poor" & vbCrLf & "Improve your starting coordinates - possibly by pasting the adjusted coords into input file and readjust", "Check input file")
                         warnedSameCoords = True ' So we only warn the user once
@@ -853,6 +866,7 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in direction obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     ' These numeric checks only warn; a non-number then fails in CShort or
@@ -864,6 +878,7 @@ Partial Public Class frmFixit4
                     If degrees >= 360 Or degrees < 0 Then
                         MessageBox.Show(" Degrees should be > 0 and < 360 do you have a typo error?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     If Not IsNumeric(Mid(lineText, 31, 2)) Then
@@ -873,6 +888,7 @@ Partial Public Class frmFixit4
                     If minutes >= 60 Then
                         MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     If Not IsNumeric(Mid(lineText, 34, 7)) Then
@@ -882,6 +898,7 @@ Partial Public Class frmFixit4
                     If seconds >= 60 Then
                         MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     ' Example: 45 30 15.5 gives 45 + 0.5 + 0.0043056 = 45.5043056 degrees.
@@ -924,24 +941,28 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in Azimuth lines should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     degrees = CShort(Mid(lineText, 27, 3))
                     If degrees >= 360 Or degrees < 0 Then
                         MessageBox.Show(" Degrees should be > 0 and < 360 do you have a typo error?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     minutes = CShort(Mid(lineText, 31, 2))
                     If minutes >= 60 Then
                         MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     seconds = CDbl(Mid(lineText, 34, 7))
                     If seconds >= 60 Then
                         MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = degrees + minutes / 60 + seconds / 3600 ' Convert to dddd.dddds
@@ -975,24 +996,28 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in Angle input lines should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     degrees = CShort(Mid(lineText, 27, 3))
                     If degrees >= 360 Or degrees < 0 Then
                         MessageBox.Show(" Degrees should be > 0 and < 360 do you have a typo error?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     minutes = CShort(Mid(lineText, 31, 2))
                     If minutes >= 60 Then
                         MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     seconds = CDbl(Mid(lineText, 34, 7))
                     If seconds >= 60 Then
                         MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = degrees + minutes / 60 + seconds / 3600 ' Convert to dddd.dddds
@@ -1007,6 +1032,8 @@ Partial Public Class frmFixit4
                 If Len(lineText) > 21 And Mid(lineText, 21, 5) <> "     " Then arcNum = CShort(Mid(lineText, 21, 5))
                 If arcNum < 0 Or arcNum > 100 Then
                     MessageBox.Show(" Plan numbers must be between 0 and 100 " & lineText, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 If Len(lineText) < 41 Or Mid(lineText, 41, 10) = "          " Then
@@ -1034,24 +1061,28 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in plan bearing obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     degrees = CShort(Mid(lineText, 27, 3))
                     If degrees >= 360 Or degrees < 0 Then
                         MessageBox.Show(" Degrees should be > 0 and < 360 do you have a typo error?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     minutes = CShort(Mid(lineText, 31, 2))
                     If minutes >= 60 Then
                         MessageBox.Show(" Minutes should be < 60 " & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     seconds = CDbl(Mid(lineText, 34, 7))
                     If seconds >= 60 Then
                         MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = degrees + minutes / 60 + seconds / 3600   ' Convert to dddd.dddds
@@ -1108,10 +1139,10 @@ Partial Public Class frmFixit4
                     obsValue(nObs) = CDbl(Mid(lineText, 26, 15))
                     ' The offset is target height (61-70) minus instrument height (51-60).
                     ' Example: instrument 1.500 and target 1.650 give 0.150.
-                    If Len(lineText) > 61 Then htOffset(nObs) = CDbl(Mid(lineText, 61, 10)) - CDbl(Mid(lineText, 51, 10))
+                    If Len(lineText) > 61 Then htOffset(nObs) = CDbl(Mid(lineText, 61, 10)) - Val(Mid(lineText, 51, 10))
                     ' The mean of instrument and target height is stored only when EDM
                     ' constants are being solved.
-                    If Len(lineText) > 61 And edmFlag Then htMean(nObs) = (CDbl(Mid(lineText, 61, 10)) + CDbl(Mid(lineText, 51, 10))) / 2
+                    If Len(lineText) > 61 And edmFlag Then htMean(nObs) = (CDbl(Mid(lineText, 61, 10)) + Val(Mid(lineText, 51, 10))) / 2
                     ' When only the instrument height is present, the offset is its negative;
                     ' with neither height present, the offset is 0.
                     If Len(lineText) >= 51 And Len(lineText) <= 61 Then htOffset(nObs) = -CDbl(Mid(lineText, 51, 10))
@@ -1159,30 +1190,34 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 26, 1) <> " " Or Mid(lineText, 30, 1) <> " " Or Mid(lineText, 33, 1) <> " " Then
                         MessageBox.Show("Columns 26, 30 and 33 in ZA obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     degrees = CShort(Mid(lineText, 27, 3))
                     If degrees >= 360 Or degrees < 0 Then
                         MessageBox.Show(" Degrees should be > 0 and < 360 do you have a typo error?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     minutes = CShort(Mid(lineText, 31, 2))
                     If minutes >= 60 Then
                         MessageBox.Show(" Minutes should be < 60" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     seconds = CDbl(Mid(lineText, 34, 7))
                     If seconds >= 60 Then
                         MessageBox.Show(" Seconds should be < 60 did you forget the decimal point?" & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = degrees + minutes / 60 + seconds / 3600 ' Convert to dddd.dddds
 
-                    ' The instrument and target heights follow the S D layout, but a blank
-                    ' field here counts as 0 instead of failing conversion.
+                    ' The instrument and target heights follow the S D layout, and a blank
+                    ' field counts as 0.
                     If Len(lineText) > 61 Then
                         If Mid(lineText, 61, 10) = "          " Then
                             highHeight = 0
@@ -1244,6 +1279,7 @@ Partial Public Class frmFixit4
                     If Mid(lineText, 25, 1) <> " " Then
                         MessageBox.Show("Column 25 in height difference obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     If Not IsNumeric(Mid(lineText, 26, 15)) Then
@@ -1278,6 +1314,7 @@ Partial Public Class frmFixit4
                 If Not IsNumeric(Mid(lineText, 11, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with line: " & vbCrLf & lineText)
                     obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 ' Point-position lines give a single point in columns 11-15 and the value in
@@ -1285,8 +1322,10 @@ Partial Public Class frmFixit4
                 fromPtNum = CShort(Mid(lineText, 11, 5))
                 nObs = nObs + 1
                 If nObs > 750 Then MessageBox.Show("TOO MANY OBSERVATIONS for this program")
-                If nObs > 750 Then Exit Sub
+                If nObs > 750 Then obsReader.Close() : outWriter.Close() : Exit Sub
                 obsFrom(nObs) = IntN(ptNum, fromPtNum, nPts)        'Internal point numbering
+                ' An unknown point gives index 0; the slot is given back and the line is not used.
+                If obsFrom(nObs) = 0 Then nObs = nObs - 1 : Continue Do
                 obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 obsType(nObs) = "EPP"
                 If fixedE(obsFrom(nObs)) Then MessageBox.Show("Don't hold E of point " & CStr(fromPtNum) & " fixed if you want to enter an EPP observation")
@@ -1295,6 +1334,8 @@ Partial Public Class frmFixit4
                 Else
                     If Mid(lineText, 25, 1) <> " " Then
                         MessageBox.Show("Column 25 in EPP obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = CDbl(Mid(lineText, 26, 15))
@@ -1318,13 +1359,17 @@ Partial Public Class frmFixit4
             If code = "NPP" Then 'Northing point position observation
                 If Not IsNumeric(Mid(lineText, 11, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with line: " & vbCrLf & lineText)
+                    obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 fromPtNum = CShort(Mid(lineText, 11, 5))
                 nObs = nObs + 1
                 If nObs > 750 Then MessageBox.Show("TOO MANY OBSERVATIONS for this program" & vbCrLf & lineText, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                If nObs > 750 Then Exit Sub
+                If nObs > 750 Then obsReader.Close() : outWriter.Close() : Exit Sub
                 obsFrom(nObs) = IntN(ptNum, fromPtNum, nPts)        'Internal point numbering
+                ' An unknown point gives index 0; the slot is given back and the line is not used.
+                If obsFrom(nObs) = 0 Then nObs = nObs - 1 : Continue Do
                 obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 obsType(nObs) = "NPP"
                 If fixedN(obsFrom(nObs)) Then MessageBox.Show("Don't hold N of point " & CStr(fromPtNum) & " fixed if you want to enter an NPP observation")
@@ -1333,6 +1378,8 @@ Partial Public Class frmFixit4
                 Else
                     If Mid(lineText, 25, 1) <> " " Then
                         MessageBox.Show("Column 25 in NPP obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = CDbl(Mid(lineText, 26, 15))
@@ -1355,13 +1402,17 @@ Partial Public Class frmFixit4
             If code = "HPP" Then 'Height point position observation
                 If Not IsNumeric(Mid(lineText, 11, 5)) Then
                     MessageBox.Show("Point numbers must be integers, problem with line: " & vbCrLf & lineText)
+                    obsReader.Close()
+                    outWriter.Close()
                     Exit Sub
                 End If
                 fromPtNum = CShort(Mid(lineText, 11, 5))
                 nObs = nObs + 1
                 If nObs > 750 Then MessageBox.Show("TOO MANY OBSERVATIONS for this program" & vbCrLf & lineText)
-                If nObs > 750 Then Exit Sub
+                If nObs > 750 Then obsReader.Close() : outWriter.Close() : Exit Sub
                 obsFrom(nObs) = IntN(ptNum, fromPtNum, nPts)        'Internal point numbering
+                ' An unknown point gives index 0; the slot is given back and the line is not used.
+                If obsFrom(nObs) = 0 Then nObs = nObs - 1 : Continue Do
                 obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 obsType(nObs) = "HPP"
                 ' An HPP counts toward the height observations that every free height needs in
@@ -1373,6 +1424,8 @@ Partial Public Class frmFixit4
                 Else
                     If Mid(lineText, 25, 1) <> " " Then
                         MessageBox.Show("Column 25 in HPP obs should be blank, check the formatting of line " & vbCrLf & lineText, "Input format error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        obsReader.Close()
+                        outWriter.Close()
                         Exit Sub
                     End If
                     obsValue(nObs) = CDbl(Mid(lineText, 26, 15))
@@ -1418,6 +1471,7 @@ Partial Public Class frmFixit4
             ' to the coordinates, so the run stops.
             If dirCount(idx) = 1 Then
                 MessageBox.Show("There is only one direction observation From point " & CStr(ptNum(idx)) & vbCrLf & "To solve for orientation parameters there needs to be 2 or more directions" & vbCrLf & "eg in a traverse you need to enter back and forward directions like ..." & vbCrLf & "DIR 2 1 " & vbCrLf & "DIR 2 3 ", "Fatal error", MessageBoxButtons.OK)
+                outWriter.Close()
                 Exit Sub
             End If
             ' A point with only one observation is warned about unless it is in a 1D network
@@ -1496,7 +1550,7 @@ Partial Public Class frmFixit4
             If nDatumParams > 0 Then MessageBox.Show("Free Net solution using Caspary's equations has been applied" & vbCrLf & CStr(nDatumParams) & " Datum transformation parameters because No parameters are held fixed and no Bayesian data")
             If StaffV And opt3D.Checked Then nDatumParams = CShort(InputBox("Do you want a 3 parameter (3 shifts) " & vbCrLf & "or 4 parameter (1 rotn 3 shift) " & vbCrLf & "or 5 parameter (1 scale 1 rotn 3 shift) or " & vbCrLf & "7 parmeter freenet?", "Free Net Parameter model", "4"))
             If nDatumParams > 0 Then outWriter.WriteLine("Free Net solution using Caspary's equations, no points held fixed, " & CStr(nDatumParams) & " Datum transformation parameters applied")
-            If opt1D.Checked And nDatumParams > 1 Then outWriter.WriteLine("Free Net uses one height shift Datum transformation parameter. Based on input coordinates of all points." & vbCrLf)
+            If opt1D.Checked And nDatumParams = 1 Then outWriter.WriteLine("Free Net uses one height shift Datum transformation parameter. Based on input coordinates of all points." & vbCrLf)
             If opt2D.Checked And nDatumParams = 3 Then outWriter.WriteLine("Free Net uses one rotation, a shift in E and a shift in N as Datum transformation parameters. Based on input coordinates of all points." & vbCrLf)
             If opt2D.Checked And nDatumParams = 4 Then outWriter.WriteLine("Free Net uses a scale factor, one rotation, a shift in E and a shift in N as Datum transformation parameters. Based on input coordinates of all points." & vbCrLf)
             If opt3D.Checked And nDatumParams = 4 Then outWriter.WriteLine("Free Net uses one rotation, a shift in E, a shift in N and a shift in H as Datum transformation parameters. Based on input coordinates of all points." & vbCrLf)
@@ -1781,6 +1835,8 @@ Partial Public Class frmFixit4
                     toPtNum = CShort(Mid(lineText, 16, 5))
                     fromInt = IntN(ptNum, fromPtNum, nPts)
                     toInt = IntN(ptNum, toPtNum, nPts)
+                    ' A point with no coordinate line gives index 0, and the line is skipped.
+                    If fromInt = 0 Or toInt = 0 Then Continue Do
                     ' A parameter number of 0 marks a fixed coordinate; Joiner receives it
                     ' unchanged.
                     fromParamE = paramE(fromInt)
@@ -1900,6 +1956,8 @@ L0:
         If coordReaderOpen Then coordReader.Dispose()
         If obsReaderOpen Then obsReader.Close()
         If obsReaderOpen Then obsReader.Dispose()
+        If misReaderOpen Then misReader.Close()
+        If joinReaderOpen Then joinReader.Close()
     End Sub
 
 End Class

@@ -257,9 +257,9 @@ Partial Public Class frmFixit4
                     numPLines += 1
                     PlanLines(numPLines) = "L1 " & FN(X(nFrom), 10, 3) & FN(Y(nFrom), 10, 3) & FN(X(nTo), 10, 3) & FN(Y(nTo), 10, 3) & vbNullString
                     If submm = True Then
-                        txtOut.Text &= FN(iOb, 3, 0) & " S Distance" & FN(OrgPt(nFrom), 5, 0) & FN(OrgPt(nTo), 5, 0) & FN(OBm, 17, 6) & FN(VRAD, 9, 1) & "mm " & FN(-OMCval / 1000, 9, 1) & " m " & FN(Vratio, 9, 1) & vbNewLine
+                        txtOut.Text &= FN(iOb, 3, 0) & " S Distance" & FN(OrgPt(nFrom), 5, 0) & FN(OrgPt(nTo), 5, 0) & FN(OBm, 17, 6) & FN(VRAD, 9, 1) & "mm " & FN(-OMCval, 9, 1) & " mm" & FN(Vratio, 9, 1) & vbNewLine
                     Else
-                        txtOut.Text &= FN(iOb, 3, 0) & " S Distance" & FN(OrgPt(nFrom), 5, 0) & FN(OrgPt(nTo), 5, 0) & FN(OBm, 17, 4) & FN(VRAD, 9, 1) & "mm " & FN(-OMCval / 1000, 9, 1) & " m " & FN(Vratio, 9, 1) & vbNewLine
+                        txtOut.Text &= FN(iOb, 3, 0) & " S Distance" & FN(OrgPt(nFrom), 5, 0) & FN(OrgPt(nTo), 5, 0) & FN(OBm, 17, 4) & FN(VRAD, 9, 1) & "mm " & FN(-OMCval, 9, 1) & " mm" & FN(Vratio, 9, 1) & vbNewLine
                     End If
                     If Math.Abs(Vratio) > 3.5 Then 'Puts in arrow if result more than 3.5 sigma
                         numPLines += 1
@@ -337,7 +337,7 @@ Partial Public Class frmFixit4
             txtOut.Text &= " " & vbNewLine
             ' Angular types print the observed value in degrees, minutes and seconds, while the
             ' others print the raw number.
-            If ObType(Maxvslin) = "ZA " Or ObType(Maxvslin) = "DIR" Or ObType(Maxvslin) = "AZI" Or ObType(Maxvslin) = "PBG" Then
+            If ObType(Maxvslin) = "ZA " Or ObType(Maxvslin) = "DIR" Or ObType(Maxvslin) = "AZI" Or ObType(Maxvslin) = "PBG" Or ObType(Maxvslin) = "ANG" Then
                 txtOut.Text &= "The max |v/s| of " & FormatNumber(Maxvs, 1) & " is in observation number " & Maxvslin & ": " & ObType(Maxvslin) & " from " & OrgPt(AtPt(Maxvslin)) & " to " & OrgPt(TargetPt(Maxvslin)) & " " & dms(OBS(Maxvslin), 1) & vbNewLine
             Else
                 txtOut.Text &= "The max |v/s| of " & FormatNumber(Maxvs, 1) & " is in observation number " & Maxvslin & ": " & ObType(Maxvslin) & " from " & OrgPt(AtPt(Maxvslin)) & " to " & OrgPt(TargetPt(Maxvslin)) & " " & OBS(Maxvslin) & vbNewLine

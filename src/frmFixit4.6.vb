@@ -573,6 +573,8 @@ Partial Public Class frmFixit4
                     If iteration = MAXiter Or chkDump.Checked Then
                         If Not L1R Then txtOut.Text = txtOut.Text & FN(ObsNo, 3, 0) & " Angle     " & FN(OrgPt(N3), 5, 0) & FN(OrgPt(N1), 5, 0) & FN(OrgPt(N2), 4, 0) & " " & dms(EV, 1) & FN(BH, 9, 1) & "sec" & FN(-V1, 8, 1) & "sec" & FN(TTT, 8, 1) & FN(rho, 6, 1) & FN(w, 7, 1) & AST & " " & OBScomm(ObsNo) & vbCrLf
                         If L1R Then txtOut.Text = txtOut.Text & FN(ObsNo, 3, 0) & " Angle     " & FN(OrgPt(N3), 5, 0) & FN(OrgPt(N1), 5, 0) & FN(OrgPt(N2), 4, 0) & " " & dms(EV, 1) & FN(BH, 9, 1) & "sec" & FN(-V1, 8, 1) & "sec" & FN(TTT, 8, 1) & " " & OBScomm(ObsNo) & vbCrLf
+                    End If
+                    If iteration = MAXiter Then
                         If TTT < -4.0 Then AP = AP + 1
                         If TTT >= -4.0 And TTT < -3.0 Then AO = AO + 1
                         If TTT >= -3.0 And TTT < -2.0 Then AN = AN + 1
@@ -1390,6 +1392,11 @@ Partial Public Class frmFixit4
                         If Abs(DX(i)) > VFkk Then VFkk = Abs(DX(i)) 'max shift in a coordinate
                     End If
                 Next
+            ElseIf Not L1R Then
+                ' The reporting pass solves nothing, so it moves nothing.
+                For i = 1 To NX
+                    DX(i) = 0.0#
+                Next
             End If
 
             If chkDump.Checked Then
@@ -1488,6 +1495,7 @@ Partial Public Class frmFixit4
             ' cases.
             If DIFcard And iteration = MAXiter - 1 Or chkDump.Checked Then
                 maxx = 0.0F
+                sumE = 0.0# : sumN = 0.0# : sumH = 0.0# : sumE0 = 0.0# : sumN0 = 0.0# : sumH0 = 0.0#
                 freetx = 0
                 shiftSum = 0.0#
                 txtOut.Text = txtOut.Text & " " & vbCrLf & " DIFF: Adjusted coordinates - Input coordinates" & vbCrLf
@@ -1513,9 +1521,10 @@ Partial Public Class frmFixit4
                 If maxx > 10.0 And tip Then txtOut.Text = txtOut.Text & "Tip: Consider copy and pasteing the adjusted coordinates of points with large changes" & vbCrLf
                 If maxx > 10.0 And tip Then txtOut.Text = txtOut.Text & " to their coordinates from prn file into the inp file. Also see plot of starting and final points" & vbCrLf
             End If
-            ' Arcs 1 to 25 are visited, so OrtN and OAng need at least 25 rows. The orientation DX
-            ' is in seconds and is divided by 3600 to give degrees, then wrapped into (-180, 180].
-            For i = 1 To 25
+            ' Arcs 1 to 25 and plan numbers 0 to 100 are visited, so OrtN and OAng need 101 rows.
+            ' The orientation DX is in seconds and is divided by 3600 to give degrees, then wrapped
+            ' into (-180, 180].
+            For i = 0 To 100
                 For N1 = 1 To NPT
                     'if curious you can look at orientation parameter changes
                     If OrtN(i, N1) <> 0 Then

@@ -463,7 +463,7 @@ Partial Public Class frmFixit4
                 If EDMcard Then NumPtsPerObs(7) = NX - 1
                 If EDMcard Then ParOb(8) = -Sdist / (1000.0# * StdDev)
                 If EDMcard Then NumPtsPerObs(8) = NX
-                If DFReduce Then ParOb(8) = -Hdist / 1000.0#
+                If DFReduce Then ParOb(8) = -Hdist / (1000.0# * StdDev)
             End If
 
 

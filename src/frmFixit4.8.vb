@@ -119,11 +119,11 @@ ERRORINVERT:    '********** Change for repeat points *******************
             deg = Fix(brg)
             min = Fix(brg * 60 - Fix(brg) * 60)
             sec = ((brg * 60) - Fix(brg) * 60 - min) * 60
-            ' Rounding in the subtractions can leave seconds a hair under 60, which would print as
-            ' 60. They are carried into minutes, and minutes into degrees below.
-            If sec > 59.99999 Then
+            ' Seconds that would print as 60 at the given places are carried into minutes, and
+            ' minutes into degrees below.
+            If Math.Round(sec, places) >= 60 Then
                 If StaffV Then MessageBox.Show("Found a secs = 60 in dms " & brg & vbCrLf & " deg " & deg & " min " & min & " secs " & sec)
-                sec -= 60
+                sec = 0
                 min = min + 1
             End If
             If min = 60 Then
@@ -146,9 +146,9 @@ ERRORINVERT:    '********** Change for repeat points *******************
             deg = Fix(brg)
             min = Fix(brg * 60 - deg * 60)
             sec = ((brg * 60) - deg * 60 - min) * 60
-            If sec > 59.99999 Then
+            If Math.Round(sec, places) >= 60 Then
                 If StaffV Then MessageBox.Show("Found a secs = 60 in dms, neg brg")
-                sec -= 60
+                sec = 0
                 min = min + 1
             End If
             If min = 60 Then

@@ -158,6 +158,7 @@ Partial Public Class frmFixit4
         If MiscPts(1) <> MiscPts(numMiscpts) Then
             ishort = True
             MessageBox.Show("Loop must have first and last point the same i.e. repeat first point at end" & vbCrLf & "This is not a loop " & vbCrLf & metresheight, "Warning in loop angle misclose calcs", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
         End If
         ' The last entry repeats the first, so the point before the first vertex is the
         ' second-to-last entry. It serves as the backsight for the angle at the first vertex.
@@ -291,7 +292,8 @@ Partial Public Class frmFixit4
                 Anorm += Math.Pow(A(j, i), 2)
             Next
         Next
-        If Anorm <= 0.0 Then End
+        ' With no off-diagonal terms the diagonal already holds the eigenvalues.
+        If Anorm <= 0.0 Then GoTo SO3
         ' The root of twice the lower-triangle sum of squares is the norm of all off-diagonal
         ' terms of a symmetric A.
         Anorm = Math.Sqrt(2.0 * Anorm)
@@ -348,7 +350,7 @@ SO2:    Overflow = False
         ' threshold until none is needed, then the threshold drops by a factor of N.
         If Overflow Then GoTo SO2
         If T > OC Then GoTo SO1
-        If chkDump.Checked Then txtOut.Text &= " Eigenvalues of Normals matrix: " & vbCrLf
+SO3:    If chkDump.Checked Then txtOut.Text &= " Eigenvalues of Normals matrix: " & vbCrLf
         If chkDump.Checked Then
             For i = 1 To N
                 txtOut.Text &= A(i, i) & vbCrLf

@@ -17,15 +17,19 @@ Public Class LsKeywordTests
 
     <Fact>
     Public Sub PlanBearingsSolveTheirSwing()
-        Dim prn As String = Ui.RunLS(New frmFixit4(), Join(Fixed12, {
+        Dim bearings As String() = {
             "PBG           1    2    1  90 30  0.000",
             "PBG           2    3    1  13  1 43.700",
             "PBG           3    4    1 265 18 20.100",
             "PBG           4    1    1 187 37 30.100",
             "PBG           1    3    1  53 37 48.400",
-            "PBG           2    4    1 312  8  0.700"}, Distances))
-        AssertTruth(prn)
-        Assert.Matches("Plan  1 orientation / swing -  0 (30 00|29 60)\.0", prn)
+            "PBG           2    4    1 312  8  0.700"}
+        ' Plan numbers run from 0 (blank) to 100.
+        For Each plan In {"    1", "   30", "     "}
+            Dim prn As String = Ui.RunLS(New frmFixit4(), Join(Fixed12, bearings.Select(Function(l) l.Substring(0, 20) & plan & l.Substring(25)).ToArray(), Distances))
+            AssertTruth(prn)
+            Assert.Matches("Plan " & Val(plan).ToString().PadLeft(2) & " orientation / swing -  0 (30 00|29 60)\.0", prn)
+        Next
     End Sub
 
     <Fact>
@@ -38,11 +42,15 @@ Public Class LsKeywordTests
                 "NPP           1              2000.000",
                 "EPP           2              1100.000",
                 "NPP           2              2000.000",
-                "HPP           1                50.000"}, e3.Skip(6).ToArray()), ui)
+                "HPP           1                50.000",
+                "EPP           9              1000.000"}, e3.Skip(6).ToArray()), ui)
             Assert.DoesNotContain(ui.Messages, Function(m) m.Contains("Free Net"))
+            Assert.Contains("Cannot find point 9 are there coordinates for it?", ui.Messages(0))
         End Using
         AssertTruth(prn)
         Assert.Equal(55.5, Ui.Coord(prn, 3)(2))
+        ' The line for the missing point 9 is left out, so it adds no residual.
+        Assert.Contains("the Variance Factor is       0.00", prn)
     End Sub
 
     <Fact>
@@ -107,6 +115,9 @@ Public Class LsKeywordTests
             Dim freePrn As String = Ui.RunLS(New frmFixit4(), Join(Free, {"EIG"}, Directions, Distances), ui)
             Assert.Contains("Approx Number of Zero Eigenvalues is 3", freePrn)
             Assert.DoesNotContain("Adjusted Coordinates", freePrn)
+            ' One unknown height: the normals have no off-diagonal terms.
+            Dim onePrn As String = Ui.RunLS(New frmFixit4(), Join(Sample("exact1d.inp").Take(4).ToArray(), {"EIG", "HEIGHT DIF    1    2              2.0000", "HEIGHT DIF    2    1             -2.0000"}), ui)
+            Assert.Contains("Approx Number of Zero Eigenvalues is 0", onePrn)
         End Using
     End Sub
 
@@ -137,6 +148,10 @@ Public Class LsKeywordTests
         ' 91.9905 - 92.1972 m.
         Assert.Matches("H Distance    1    2 +99\.9967 +2\.2mm +3\.3 mm", prn)
         Assert.Matches("H Distance    2    3 +92\.1972 +2\.2mm +-206\.7 mm", prn)
+        ' 100.0231 observed against sqrt(100^2 + 2.35^2) = 100.0276 m from the start coordinates.
+        Dim f3 As New frmFixit4()
+        f3.txtMaxIter.Text = "0"
+        Assert.Matches("S Distance    1    2 +100\.0231 +2\.2mm +4\.5 mm", Ui.RunLS(f3, Ui.InpFile(Sample("exact3d.inp"))))
     End Sub
 
     <Fact>
@@ -156,14 +171,97 @@ Public Class LsKeywordTests
             Dim prn As String = Ui.RunLS(New frmFixit4(), Join(n2, {"FOO       1"}), ui)
             Assert.Contains("Contains an unknown or incorrect keyword", ui.Messages(0))
             Assert.Contains("Adjusted Coordinates", prn)
-            Ui.RunLS(New frmFixit4(), Join(n2.Take(7).ToArray(), {"DIRECTION     1    1    1  77 41  59.232"}), ui)
+            ' The report written before a reader error is kept.
+            Assert.Contains("Test network 2d", Ui.RunLS(New frmFixit4(), Join(n2.Take(7).ToArray(), {"DIRECTION     1    1    1  77 41  59.232"}), ui))
             Assert.StartsWith(" From and To are the same point", ui.Messages(1))
             Ui.RunLS(New frmFixit4(), Join(n2.Take(7).ToArray(), {"DIRECTION     1    2    1  77x41  59.232"}), ui)
             Assert.StartsWith("Columns 26, 30 and 33 in direction obs should be blank", ui.Messages(2))
             Ui.RunLS(New frmFixit4(), Join(n2.Take(2).ToArray(), Enumerable.Range(1, 201).Select(Function(i) "COORDINATE" & i.ToString().PadLeft(5) & "     P" & i.ToString().PadRight(14) & " " & (1000 + i).ToString("0.000").PadLeft(14) & "       2000.000").ToArray()), ui)
             Assert.StartsWith("TOO MANY POINTS for this program", ui.Messages(3))
-            Assert.Equal(4, ui.Messages.Count)
+            Assert.Contains("Test network 2d", Ui.RunLS(New frmFixit4(), Join(n2.Take(7).ToArray()), ui))
+            Assert.StartsWith("There is only one direction observation From point 1", ui.Messages(4))
+            Assert.Equal(5, ui.Messages.Count)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub JoinsFollowTheAdjustedCoordinatesAndTheirEllipses()
+        ' East-west line: two 10 mm distances against a 1" azimuth, so the relative ellipse has
+        ' no covariance and its major axis lies east.
+        Dim ew As String = Ui.RunLS(New frmFixit4(), Ui.InpFile(
+            Coords(0),
+            "COORDINATE    1 EN  Pt1                   1000.000       2000.000",
+            "COORDINATE    2     Pt2                   1100.000       2000.000",
+            "H DISTANCE    1    2            100.0000      10.0",
+            "H DISTANCE    2    1            100.0000      10.0",
+            "AZIMUTH       1    2       90  0  0.000        1.0",
+            "JOIN          1    2"))
+        Assert.Matches("(?m)^    1    2 +100\.0000 .* +90\r?$", ew)
+        ' After one iteration the join is taken from the coordinates the report prints.
+        Dim f As New frmFixit4()
+        f.txtMaxIter.Text = "1"
+        Dim once As String = Ui.RunLS(f, Join(Sample("net2d.inp"), {"JOIN          3    4"}))
+        Dim p3 As Double() = Ui.Coord(once, 3), p4 As Double() = Ui.Coord(once, 4)
+        Dim joined As Double = CDbl(Text.RegularExpressions.Regex.Match(once, "(?m)^    3    4 +(\d+\.\d+) ").Groups(1).Value)
+        Assert.Equal(Math.Sqrt((p3(0) - p4(0)) ^ 2 + (p3(1) - p4(1)) ^ 2), joined, 3)
+        ' A 1D join 5.5 m down draws no plan line; only joins within 1 dm do.
+        Dim h As New frmFixit4()
+        Ui.RunLS(h, Join(Sample("exact1d.inp"), {"JOIN          3    1"}))
+        Assert.DoesNotContain(CType(Ui.Field(h, "PlanLines"), String()), Function(l) l IsNot Nothing AndAlso l.StartsWith("L7"))
+    End Sub
+
+    <Fact>
+    Public Sub SlopeDistancesReadUnderSloAndWithABlankInstrumentHeight()
+        Dim e3 As String() = Sample("exact3d.inp")
+        Using ui As New Ui()
+            Dim prn As String = Ui.RunLS(New frmFixit4(), Ui.InpFile(e3.Select(Function(l) l.Replace("S DISTANCE", "SLOPE DIST")).ToArray()), ui)
+            Assert.DoesNotContain(ui.Messages, Function(m) m.Contains("unknown or incorrect keyword"))
+            Assert.Equal(New Double() {1120.0, 2090.0, 55.5}, Ui.Coord(prn, 3))
+            Assert.Equal(New Double() {1010.0, 2080.0, 51.2}, Ui.Coord(prn, 4))
+            ' With no instrument height the target height alone is the offset.
+            prn = Ui.RunLS(New frmFixit4(), Ui.InpFile(e3.Select(Function(l) If(l.StartsWith("S DIST"), l.Replace("   1.500", "        "), l)).ToArray()), ui)
+            Assert.DoesNotContain(ui.Messages, Function(m) m.StartsWith("Possible error in input file"))
+            Assert.Contains("Adjusted Coordinates", prn)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DirectionsBetweenPointsWithTheSameStartCoordinatesKeepAFiniteWeight()
+        ' Point 5 (truly 1050, 2050) starts on point 4's start coordinates.
+        Dim prn As String
+        Using ui As New Ui()
+            prn = Ui.RunLS(New frmFixit4(), Join(Fixed12, {"COORDINATE    5     Pt5                   1010.400       2079.700"}, Directions, Distances, {
+                "DIRECTION     1    5    1 325  0  0.000",
+                "DIRECTION     4    5    1 339 44 41.573",
+                "DIRECTION     5    1    1   0  0  0.000",
+                "DIRECTION     5    4    1  81 52 11.632",
+                "H DISTANCE    1    5             70.7107",
+                "H DISTANCE    4    5             50.0000"}), ui)
+            Assert.StartsWith("Two points have same starting coordinates: 4 and 5", ui.Messages(0))
+        End Using
+        AssertTruth(prn)
+        Assert.Equal(New Double() {1050.0, 2050.0}, Ui.Coord(prn, 5).Take(2))
+        Assert.Matches("Direction +5 +4 +1 +81 52 11\.6 +291\.7sec", prn)
+    End Sub
+
+    <Fact>
+    Public Sub SimulatedEdmScaleIsWeightedWithOrWithoutTheSlopeReduction()
+        ' On flat ground the slope reduction changes nothing, so both answers give one report.
+        Dim flat As String() = Fixed12.Select(Function(l) If(l.StartsWith("COO"), l.Substring(0, 66) & "        50.000", l)).ToArray()
+        flat(1) = flat(1).Replace(" EN  ", " ENH")
+        Dim inp As String = Join(flat, {"SIM", "EDM"}, Directions, Distances.Select(Function(l) "S" & l.Substring(1)).ToArray(), {
+            "HEIGHT DIF    1    2              0.0000",
+            "HEIGHT DIF    1    3              0.0000",
+            "HEIGHT DIF    1    4              0.0000"})
+        Dim reports As New List(Of String)
+        For Each answer In {"Yes", "No"}
+            Using ui As New Ui()
+                ui.Replies.Enqueue(answer)
+                reports.Add(Text.RegularExpressions.Regex.Replace(Ui.RunLS(New frmFixit4(), inp, ui), "Date and Time.*", ""))
+                Assert.Equal("Apply JMR's correction for slope and elevation to distances?", ui.Messages(0))
+            End Using
+        Next
+        Assert.Equal(reports(0), reports(1))
     End Sub
 
 End Class

@@ -73,6 +73,14 @@ Public Class MainWindowTests
         Assert.Null(f.picPlan.Image)
         Assert.False(f.checkSpts.Checked)
         Assert.True(f.checkdir.Checked AndAlso f.CheckLowr.Checked AndAlso f.Checkee.Checked AndAlso f.Checkout.Checked)
+        ' Cancel keeps the file and its plan.
+        Ui.RunLS(f, inp)
+        Using ui As New Ui()
+            ui.Files.Enqueue(Nothing)
+            Ui.Click(f.btnOpen)
+        End Using
+        Assert.Equal(inp, f.InFile)
+        Assert.NotNull(f.picPlan.Image)
     End Sub
 
     <Fact>
@@ -98,7 +106,9 @@ Public Class MainWindowTests
     <Fact>
     Public Sub KmlGivesLatitudesAndLongitudesWithDistanceLines()
         Dim f As New frmFixit4()
-        f.InFile = Path.Combine(Ui.WorkDir("mga.inp"), "mga.inp")
+        f.InFile = Path.Combine(Ui.WorkDir(), "mga.inp")
+        ' Point 4 is off the MGA grid, so it gets no placemark.
+        File.WriteAllLines(f.InFile, Sample("mga.inp").Concat({"COORDINATE    4     Four                   100.000        200.000"}))
         Using ui As New Ui()
             For Each answer In {"1", "MGA", "56"}
                 ui.Inputs.Enqueue(answer)
@@ -111,6 +121,33 @@ Public Class MainWindowTests
         Assert.Contains("<coordinates>151.20660,-33.85928,12</coordinates>", kml)
         Assert.Contains("<coordinates>151.20683,-33.85847,16</coordinates>", kml)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(kml, "<LineString>").Count)
+        Assert.DoesNotContain("<name>Four</name>", kml)
+    End Sub
+
+    ''' <summary>Runs "INP to KML" with the answers given and returns the messages shown.</summary>
+    Private Shared Function Kml(ByVal inp As String, ParamArray answers() As String) As List(Of String)
+        Dim f As New frmFixit4()
+        f.InFile = inp
+        Using ui As New Ui()
+            For Each answer In answers
+                ui.Inputs.Enqueue(answer)
+            Next
+            Ui.Click(f.btnkml)
+            Return ui.Messages
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub KmlTakesIsgCoordinatesOnTheirOwnEllipsoidAndClosesOnErrors()
+        ' ISG 56/1 (ANS ellipsoid): -33.859877, 151.199933, computed separately.
+        Dim isg As String = Ui.InpFile("COORDINATE    1     Isg                 318500.000    1252075.100         10.000")
+        Kml(isg, "0", "ISG", "561", "0", "0")
+        Assert.Contains("<coordinates>151.19993,-33.85988,10</coordinates>", File.ReadAllText(Path.ChangeExtension(isg, ".kml")))
+        Dim bad As String = Ui.InpFile("COORDINATE   x1     Bad                   334000.000    6252000.000")
+        Assert.StartsWith("Point numbers must be integers", Kml(bad, "0", "MGA", "56").Last())
+        Assert.Contains("<kml", File.ReadAllText(Path.ChangeExtension(bad, ".kml")))
+        ' Cancelling the zone prompt ends in the error message.
+        Assert.StartsWith("Possible error in input file", Kml(isg, "0", "MGA", Nothing).Single())
     End Sub
 
 End Class

@@ -35,8 +35,12 @@ Public Class SlipTests
             "DIRECTION     2    1    1  69 53  59.055",
             "DIRECTION     2    3    1 172 25  40.918",
             "DIRECTION     2    4    1 111 32   0.102",
-            "H DISTANCE    3    9             50.0000"))
+            "H DISTANCE    3    9             50.0000",
+            "H DISTANCE    1    5             50.0000",
+            "DIRECTION     1    5    1 347 41  59.232"))
         Assert.Contains("COORDINATE    9                         1050.000      2000.000        51.100", prn)
+        ' Point 5 is first named by a distance, then by a direction: it is solved from both.
+        Assert.Matches("COORDINATE    5 +1000\.000 +2050\.000 ", prn)
     End Sub
 
     <Fact>
