@@ -832,7 +832,6 @@ Partial Public Class frmFixit4
                     If horDistSq = 0 And Not warnedSameCoords Then
                         MessageBox.Show("Two points have same starting coordinates: " & CStr(fromPtNum) & " and " & CStr(toPtNum), "Check input file")
                         warnedSameCoords = True ' So we only warn the user once
-                        horDistSq = 1
                     End If
                     If horDistSq = 0 Then horDistSq = 1
                     If horDistSq > 0 And horDistSq <= 1 And Not warnedSameCoords And centringSd <> 0 Then

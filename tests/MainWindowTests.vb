@@ -105,23 +105,16 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub KmlGivesLatitudesAndLongitudesWithDistanceLines()
-        Dim f As New frmFixit4()
-        f.InFile = Path.Combine(Ui.WorkDir(), "mga.inp")
+        Dim inp As String = Path.Combine(Ui.WorkDir(), "mga.inp")
         ' Point 4 is off the MGA grid, so it gets no placemark.
-        File.WriteAllLines(f.InFile, Sample("mga.inp").Concat({"COORDINATE    4     Four                   100.000        200.000"}))
-        Using ui As New Ui()
-            For Each answer In {"1", "MGA", "56"}
-                ui.Inputs.Enqueue(answer)
-            Next
-            Ui.Click(f.btnkml)
-            Assert.Equal(1, ui.Messages.Count)
-        End Using
-        Dim kml As String = File.ReadAllText(Path.ChangeExtension(f.InFile, ".kml"))
-        Assert.Contains("<coordinates>151.20551,-33.85926,10</coordinates>", kml)
-        Assert.Contains("<coordinates>151.20660,-33.85928,12</coordinates>", kml)
-        Assert.Contains("<coordinates>151.20683,-33.85847,16</coordinates>", kml)
-        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(kml, "<LineString>").Count)
-        Assert.DoesNotContain("<name>Four</name>", kml)
+        File.WriteAllLines(inp, Sample("mga.inp").Concat({"COORDINATE    4     Four                   100.000        200.000"}))
+        Assert.Equal(1, Kml(inp, "1", "MGA", "56").Count)
+        Dim kmlText As String = File.ReadAllText(Path.ChangeExtension(inp, ".kml"))
+        Assert.Contains("<coordinates>151.20551,-33.85926,10</coordinates>", kmlText)
+        Assert.Contains("<coordinates>151.20660,-33.85928,12</coordinates>", kmlText)
+        Assert.Contains("<coordinates>151.20683,-33.85847,16</coordinates>", kmlText)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(kmlText, "<LineString>").Count)
+        Assert.DoesNotContain("<name>Four</name>", kmlText)
     End Sub
 
     ''' <summary>Runs "INP to KML" with the answers given and returns the messages shown.</summary>
