@@ -47,7 +47,7 @@ Partial Public Class frmFixit4
         Dim distancek As Double, dismm As Double
         Dim dodjmr As Boolean, freeNet As Boolean
         Dim TRANDA As Double, TRANDAA As Double, MinTT As Double
-        Dim Sum As Double, MAXration As Single, MAXratio As Short
+        Dim Sum As Double, MAXratioValue As Single, MAXratio As Short
         Dim VFkk As Double
         Dim AC As Short
         Dim inDatum As Short
@@ -58,7 +58,7 @@ Partial Public Class frmFixit4
         Dim maxx As Single, shift2D As Single, freetx As Integer
         Dim NP As Double, shiftSum As Double
         Dim sumE, sumN, sumH, sumE0, sumN0, sumH0 As Double
-        Dim Riv(NPT) As Double, Rivk(NPT) As Double, Riva(NPT) As Double
+        Dim startE(NPT) As Double, startN(NPT) As Double, startH(NPT) As Double
         Dim Dmat(NX, NX) As Double
         Dim sumNN(NX, NX) As Double
         Dim r(NX, numTransParams) As Double
@@ -93,9 +93,9 @@ Partial Public Class frmFixit4
         'keep the starting coordinates
         If DIFcard Or chkDump.Checked Or freeNet Then
             For i = 1 To NPT
-                Riv(i) = Ee(i)
-                Rivk(i) = N(i)
-                Riva(i) = H(i)
+                startE(i) = Ee(i)
+                startN(i) = N(i)
+                startH(i) = H(i)
             Next
         End If
 
@@ -107,11 +107,11 @@ Partial Public Class frmFixit4
                 ' and 2i are point i's E and N, which matches the unknowns only if they are
                 ' numbered in that order. Coordinates enter divided by 1000, i.e. in kilometres.
                 For i = 1 To NPT
-                    r(2 * i - 1, 1) = Rivk(i) / 1000.0#
+                    r(2 * i - 1, 1) = startN(i) / 1000.0#
                     r(2 * i - 1, 2) = 1.0#
                     r(2 * i - 1, 3) = 0.0#
                     If chkDump.Checked Then txtOut.Text = txtOut.Text & i & " " & r(2 * i - 1, 1) & "  " & r(2 * i - 1, 2) & "  " & r(2 * i - 1, 3) & vbCrLf
-                    r(2 * i, 1) = -Riv(i) / 1000.0#
+                    r(2 * i, 1) = -startE(i) / 1000.0#
                     r(2 * i, 2) = 0.0#
                     r(2 * i, 3) = 1.0#
                     If chkDump.Checked Then txtOut.Text = txtOut.Text & i & " " & r(2 * i, 1) & "  " & r(2 * i, 2) & "  " & r(2 * i, 3) & vbCrLf
@@ -131,13 +131,13 @@ Partial Public Class frmFixit4
             If numTransParams = 4 Then
                 If chkDump.Checked Then txtOut.Text = txtOut.Text & " Matrix D for Free net solution " & vbCrLf
                 For i = 1 To NPT
-                    r(2 * i - 1, 1) = Riv(i) / 1000.0#
-                    r(2 * i - 1, 2) = Rivk(i) / 1000.0#
+                    r(2 * i - 1, 1) = startE(i) / 1000.0#
+                    r(2 * i - 1, 2) = startN(i) / 1000.0#
                     r(2 * i - 1, 3) = 1.0#
                     r(2 * i - 1, 4) = 0.0#
                     If chkDump.Checked Then txtOut.Text = txtOut.Text & i & " " & r(2 * i - 1, 1) & "  " & r(2 * i - 1, 2) & "  " & r(2 * i - 1, 3) & "  " & r(2 * i - 1, 4) & "  " & vbCrLf
-                    r(2 * i, 1) = Rivk(i) / 1000.0#
-                    r(2 * i, 2) = -Riv(i) / 1000.0#
+                    r(2 * i, 1) = startN(i) / 1000.0#
+                    r(2 * i, 2) = -startE(i) / 1000.0#
                     r(2 * i, 3) = 0.0#
                     r(2 * i, 4) = 1.0#
                     If chkDump.Checked Then txtOut.Text = txtOut.Text & i & " " & r(2 * i, 1) & "  " & r(2 * i, 2) & "  " & r(2 * i, 3) & "  " & r(2 * i, 4) & "  " & vbCrLf
@@ -187,13 +187,13 @@ Partial Public Class frmFixit4
                     If StaffV = True And inDatum = 0 Then txtOut.Text = txtOut.Text & "Point " & OrgPt(i) & " is not part of the datum in the Freenet adjustment" & vbCrLf
                     If inDatum = 0 Then r(3 * i - 2, 1) = 0.0#
                     ' Four columns: rotation about the vertical, then translations in E, N and H.
-                    If inDatum = 1 Then r(3 * i - 2, 1) = Rivk(i) / 1000.0#
+                    If inDatum = 1 Then r(3 * i - 2, 1) = startN(i) / 1000.0#
                     If inDatum = 0 Then r(3 * i - 2, 2) = 0.0#
                     If inDatum = 1 Then r(3 * i - 2, 2) = 1.0#
                     r(3 * i - 2, 3) = 0.0#
                     r(3 * i - 2, 4) = 0.0#
                     If inDatum = 0 Then r(3 * i - 1, 1) = 0.0#
-                    If inDatum = 1 Then r(3 * i - 1, 1) = -Riv(i) / 1000.0#
+                    If inDatum = 1 Then r(3 * i - 1, 1) = -startE(i) / 1000.0#
                     r(3 * i - 1, 2) = 0.0#
                     If inDatum = 0 Then r(3 * i - 1, 3) = 0.0#
                     If inDatum = 1 Then r(3 * i - 1, 3) = 1.0#
@@ -217,17 +217,17 @@ Partial Public Class frmFixit4
                 For i = 1 To NPT
                     ' Five columns: scale (E, N, H), rotation about the vertical, and translations
                     ' in E, N and H.
-                    r(3 * i - 2, 1) = Riv(i) / 1000.0#
-                    r(3 * i - 2, 2) = Rivk(i) / 1000.0#
+                    r(3 * i - 2, 1) = startE(i) / 1000.0#
+                    r(3 * i - 2, 2) = startN(i) / 1000.0#
                     r(3 * i - 2, 3) = 1.0#
                     r(3 * i - 2, 4) = 0.0#
                     r(3 * i - 2, 5) = 0.0#
-                    r(3 * i - 1, 1) = Rivk(i) / 1000.0#
-                    r(3 * i - 1, 2) = -Riv(i) / 1000.0#
+                    r(3 * i - 1, 1) = startN(i) / 1000.0#
+                    r(3 * i - 1, 2) = -startE(i) / 1000.0#
                     r(3 * i - 1, 3) = 0.0#
                     r(3 * i - 1, 4) = 1.0#
                     r(3 * i - 1, 5) = 0.0#
-                    r(3 * i, 1) = Riva(i) / 1000.0#
+                    r(3 * i, 1) = startH(i) / 1000.0#
                     r(3 * i, 2) = 0.0#
                     r(3 * i, 3) = 0.0#
                     r(3 * i, 4) = 0.0#
@@ -247,23 +247,23 @@ Partial Public Class frmFixit4
                 For i = 1 To NPT
                     ' Seven columns: scale, two rotations that mix H with N and with E, rotation
                     ' about the vertical, and three translations.
-                    r(3 * i - 2, 1) = Riv(i) / 1000.0#
+                    r(3 * i - 2, 1) = startE(i) / 1000.0#
                     r(3 * i - 2, 2) = 0.0#
-                    r(3 * i - 2, 3) = -Riva(i) / 1000.0#
-                    r(3 * i - 2, 4) = Rivk(i) / 1000.0#
+                    r(3 * i - 2, 3) = -startH(i) / 1000.0#
+                    r(3 * i - 2, 4) = startN(i) / 1000.0#
                     r(3 * i - 2, 5) = 1.0#
                     r(3 * i - 2, 6) = 0.0#
                     r(3 * i - 2, 7) = 0.0#
-                    r(3 * i - 1, 1) = Rivk(i) / 1000.0#
-                    r(3 * i - 1, 2) = Riva(i) / 1000.0#
+                    r(3 * i - 1, 1) = startN(i) / 1000.0#
+                    r(3 * i - 1, 2) = startH(i) / 1000.0#
                     r(3 * i - 1, 3) = 0.0#
-                    r(3 * i - 1, 4) = -Riv(i) / 1000.0#
+                    r(3 * i - 1, 4) = -startE(i) / 1000.0#
                     r(3 * i - 1, 5) = 0.0#
                     r(3 * i - 1, 6) = 1.0#
                     r(3 * i - 1, 7) = 0.0#
-                    r(3 * i, 1) = Riva(i) / 1000.0#
-                    r(3 * i, 2) = -Rivk(i) / 1000.0#
-                    r(3 * i, 3) = Riv(i) / 1000.0#
+                    r(3 * i, 1) = startH(i) / 1000.0#
+                    r(3 * i, 2) = -startN(i) / 1000.0#
+                    r(3 * i, 3) = startE(i) / 1000.0#
                     r(3 * i, 4) = 0.0#
                     r(3 * i, 5) = 0.0#
                     r(3 * i, 6) = 0.0#
@@ -285,7 +285,7 @@ Partial Public Class frmFixit4
         For iteration = 0 To MAXiter
             Sum = 0.0#
             maxv_s = 0.0F
-            MAXration = 0.0F
+            MAXratioValue = 0.0F
             If L1R Then
                 ' Rows nObs+1 and nObs+2 and columns NX+1 and NX+2 are extra cells. The rank,
                 ' minimum sum, exit code and simplex iteration count are read back from them after
@@ -983,8 +983,8 @@ Partial Public Class frmFixit4
                     End If
                 End If
                 If iteration = MAXiter Then
-                    If Abs(w) > MAXration And Not L1R Then
-                        MAXration = Abs(w)
+                    If Abs(w) > MAXratioValue And Not L1R Then
+                        MAXratioValue = Abs(w)
                         MAXratio = ObsNo
                     End If
                 End If
@@ -1196,9 +1196,9 @@ Partial Public Class frmFixit4
                 End If
                 If L1R = False Then
                     If ObType(MAXratio) = "ZA " Or ObType(MAXratio) = "DIR" Or ObType(MAXratio) = "AZI" Or ObType(MAXratio) = "PBG" Then
-                        txtOut.Text = txtOut.Text & "The max |v/sv| of " & FormatNumber(MAXration, 1) & " is in observation number " & MAXratio & ": " & ObType(MAXratio) & " from " & OrgPt(AtPt(MAXratio)) & " to " & OrgPt(TargetPt(MAXratio)) & " obs = " & dms(OBS(MAXratio), 1) & vbCrLf
+                        txtOut.Text = txtOut.Text & "The max |v/sv| of " & FormatNumber(MAXratioValue, 1) & " is in observation number " & MAXratio & ": " & ObType(MAXratio) & " from " & OrgPt(AtPt(MAXratio)) & " to " & OrgPt(TargetPt(MAXratio)) & " obs = " & dms(OBS(MAXratio), 1) & vbCrLf
                     Else
-                        txtOut.Text = txtOut.Text & "The max |v/sv| of " & FormatNumber(MAXration, 1) & " is in observation number " & MAXratio & ": " & ObType(MAXratio) & " from " & OrgPt(AtPt(MAXratio)) & " to " & OrgPt(TargetPt(MAXratio)) & " obs = " & OBS(MAXratio) & vbCrLf
+                        txtOut.Text = txtOut.Text & "The max |v/sv| of " & FormatNumber(MAXratioValue, 1) & " is in observation number " & MAXratio & ": " & ObType(MAXratio) & " from " & OrgPt(AtPt(MAXratio)) & " to " & OrgPt(TargetPt(MAXratio)) & " obs = " & OBS(MAXratio) & vbCrLf
                     End If
                     txtOut.Text = txtOut.Text & "Pope's Tau criterion at alpha 5% for v/sv is about " & FormatNumber(PopeTau(nObs, nObs - NX), 2) & vbCrLf
                 End If
@@ -1491,7 +1491,7 @@ Partial Public Class frmFixit4
             End If
 
             ' And binds tighter than Or, so this reads (DIFcard And last solving pass) Or chkDump.
-            ' The starting coordinates in Riv, Rivk and Riva were kept for exactly these two
+            ' The starting coordinates in startE, startN and startH were kept for exactly these two
             ' cases.
             If DIFcard And iteration = MAXiter - 1 Or chkDump.Checked Then
                 maxx = 0.0F
@@ -1501,20 +1501,20 @@ Partial Public Class frmFixit4
                 txtOut.Text = txtOut.Text & " " & vbCrLf & " DIFF: Adjusted coordinates - Input coordinates" & vbCrLf
                 txtOut.Text = txtOut.Text & "               DE        DN        DH      Total Distance (m)" & vbCrLf
                 For i = 1 To NPT
-                    NP = Sqrt((Ee(i) - Riv(i)) ^ 2 + (N(i) - Rivk(i)) ^ 2 + (H(i) - Riva(i)) ^ 2)
+                    NP = Sqrt((Ee(i) - startE(i)) ^ 2 + (N(i) - startN(i)) ^ 2 + (H(i) - startH(i)) ^ 2)
                     shiftSum = shiftSum + NP ^ 2
-                    shift2D = Sqrt((Ee(i) - Riv(i)) ^ 2 + (N(i) - Rivk(i)) ^ 2)
+                    shift2D = Sqrt((Ee(i) - startE(i)) ^ 2 + (N(i) - startN(i)) ^ 2)
                     sumE = sumE + Ee(i)
                     sumN = sumN + N(i)
                     sumH = sumH + H(i)
-                    sumE0 = sumE0 + Riv(i)
-                    sumN0 = sumN0 + Rivk(i)
-                    sumH0 = sumH0 + Riva(i)
+                    sumE0 = sumE0 + startE(i)
+                    sumN0 = sumN0 + startN(i)
+                    sumH0 = sumH0 + startH(i)
                     If shift2D > maxx Then
                         maxx = shift2D
                         freetx = OrgPt(i)
                     End If
-                    txtOut.Text = txtOut.Text & "Point" & FN(OrgPt(i), 5, 0) & FN(Ee(i) - Riv(i), 10, 4) & FN(N(i) - Rivk(i), 10, 4) & FN(H(i) - Riva(i), 10, 4) & FN(NP, 10, 4) & vbCrLf
+                    txtOut.Text = txtOut.Text & "Point" & FN(OrgPt(i), 5, 0) & FN(Ee(i) - startE(i), 10, 4) & FN(N(i) - startN(i), 10, 4) & FN(H(i) - startH(i), 10, 4) & FN(NP, 10, 4) & vbCrLf
                 Next
                 If StaffV Then txtOut.Text = txtOut.Text & "||coord shift|| = " & FN(Sqrt(shiftSum), 8, 4) & " Mean of starting coords: " & FN(sumE0 / NPT, 14, 4) & FN(sumN0 / NPT, 16, 4) & FN(sumH0 / NPT, 14, 4) & vbCrLf & "                           Mean of adjusted coords: " & FN(sumE / NPT, 14, 4) & FN(sumN / NPT, 16, 4) & FN(sumH / NPT, 14, 4) & vbCrLf
                 If Not opt1D.Checked Then txtOut.Text = txtOut.Text & "Point" & FN(freetx, 5, 0) & " has the largest 2D shift = " & FN(maxx, 10, 4) & vbCrLf

@@ -3,10 +3,10 @@ Partial Public Class frmFixit4
 
     Public Sub to_geo(ByRef phi As Double, ByRef lamda As Double, ByVal zone As Integer, _
                       ByVal Mapsystem As String, ByVal east As Double, ByVal north As Double)
-        Dim a, b, c, d, pi, e, f, g, h, i, j, k, l, m, fe, fn, t As Double
-        ' pi is really the radians-to-degrees factor (45/atan(1) = 57.2958), and b is its inverse,
+        Dim a, b, c, d, r2d, e, f, g, h, i, j, k, l, m, fe, fn, t As Double
+        ' r2d is the radians-to-degrees factor (45/atan(1) = 57.2958), and b is its inverse,
         ' degrees to radians.
-        pi = 45 / Math.Atan(1.0#)
+        r2d = 45 / Math.Atan(1.0#)
         b = Math.Atan(1.0#) / 45
         h = 0.9996      's(Kruger)
         a = 6378137.0#  'GRS80:Radius
@@ -96,11 +96,11 @@ Partial Public Class frmFixit4
              (15 * (m ^ 2) * (15 - 98 * k + 15 * j)) + (180 * m * (5 * k - 3 * j)) + (360 * j)))
         phi = phi + (g * ((f ^ 7) * east / 40320) *
              ((1385 + 3633 * k + 4095 * j + 1575 * (t ^ 6))))
-        phi = phi * pi
+        phi = phi * r2d
         k = (1 / Math.Cos(fn) * f) - (1 / Math.Cos(fn) * (f ^ 3) / 6 * (m + 2 * k)) + ((f ^ 5) / Math.Cos(fn) / 120) * ((-4 * (m ^ 3) * (1 - 6 * k) + ((m ^ 2) * (9 - 68 * k)) + (72 * m * k) + (24 * j))) -
                (((f ^ 7) / Math.Cos(fn) / 5040) * (61 + 662 * k + 1320 * j + 720 * (t ^ 6)))
 
-        k = k * pi
+        k = k * r2d
         lamda = i + k
     End Sub
 

@@ -5,16 +5,16 @@ Partial Public Class frmFixit4
 
     Private Sub btnkml_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnkml.Click
         Dim Lati, Longi, EShift, NShift As Double
-        Dim I, LineNum, NumPts, temp1, temp2, ITo As Short
-        Dim MLine As Integer
+        Dim I, LineNum, NumPts, fromNo, toNo, ITo As Short
+        Dim zone As Integer
         Dim keyword, Ans, kmlout As String
         Dim Pntk(1000) As String
         Dim EPntNo(1000) As Short
-        Dim Roff, DistOnly, HasHead, SDF, Xout, FileDone As Boolean
+        Dim instreamOpen, DistOnly, HasHead, SDF, Xout, FileDone As Boolean
         Dim KmlObs As String
-        Dim Pidno, DistO2, rudl As Boolean
+        Dim plotIdNumbers, roundLabels As Boolean
         Dim EP(1000), NP(1000), ELht(1000), LatP(1000), LonP(1000) As Double
-        Dim Lastpt As String
+        Dim lineText As String
         Dim Ellipsoid As String
         Dim instream2 As StreamReader
 
@@ -33,7 +33,7 @@ Partial Public Class frmFixit4
         Ans = "0"
         Ans = InputBox("Do you want points and lines? Enter:" & vbCrLf & vbCrLf & "0 for no observation lines (smaller kml file)" & vbCrLf & "1 for distance lines or " & vbCrLf & _
        "2 for all obs lines", "Create kml from input file, not adjusted coords", "0")
-        MLine = 56
+        zone = 56
         Ellipsoid = "MGA"
         Ellipsoid = InputBox("Are your coordinates on MGA or ISG, or local", "MGA or ISG?", "MGA")
         ' Upper-casing makes the MGA or ISG answer case-insensitive.
@@ -42,8 +42,8 @@ Partial Public Class frmFixit4
             MsgBox("Sorry FIXIT4 kml generator will not work for your data") : Exit Sub
         End If
         ' ISG zones are entered as one number, e.g. 56/1 as 561.
-        If Ellipsoid = "ISG" Then MLine = InputBox("What zone number is your data? Enter eg 56/1 as 561", "Zone", "561")
-        If Ellipsoid = "MGA" Then MLine = InputBox("What zone number is your data?", "Zone", "56")
+        If Ellipsoid = "ISG" Then zone = InputBox("What zone number is your data? Enter eg 56/1 as 561", "Zone", "561")
+        If Ellipsoid = "MGA" Then zone = InputBox("What zone number is your data?", "Zone", "56")
         ' Shifts are asked only in this case; otherwise EShift and NShift stay 0.
         If StaffV = True Or Ellipsoid = "ISG" Then
             EShift = InputBox("How many metres East do you want to shift the coords to match the photos?", "Shift E", "0")
@@ -51,36 +51,36 @@ Partial Public Class frmFixit4
         End If
         MessageBox.Show("This kml file uses input file starting coordinates not adjusted coordinates", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Xout = False
-        rudl = False
+        roundLabels = False
 
 
         If StaffV = True Then
-            If MessageBox.Show("Do you want to round off ENH coordinates in labels to nearest metre for kml file?", "Round off labels?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then rudl = True
-            If MessageBox.Show("Do you want to plot point ID numbers (yes) or point names (no) for kml file?", "Plot point ID numbers?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then Pidno = True
+            If MessageBox.Show("Do you want to round off ENH coordinates in labels to nearest metre for kml file?", "Round off labels?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then roundLabels = True
+            If MessageBox.Show("Do you want to plot point ID numbers (yes) or point names (no) for kml file?", "Plot point ID numbers?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then plotIdNumbers = True
         End If
 
         '   Set up kml output file
         Dim instream As New StreamReader(InFile)
 
         ' Marks the reader as open so ErrorHandler knows to close it.
-        Roff = True
+        instreamOpen = True
 
-        Dim GPX As New StreamWriter(kmlout, False) ' write to kml file
-        GPX.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>" & _
+        Dim kmlWriter As New StreamWriter(kmlout, False) ' write to kml file
+        kmlWriter.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>" & _
                       vbCrLf & "<kml xmlns=""http://earth.google.com/kml/2.2"">" & vbCrLf)
-        GPX.WriteLine("<Document xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"">" & vbCrLf)
+        kmlWriter.WriteLine("<Document xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"">" & vbCrLf)
         ' The header records the projection and shift applied, so the file states what was done to
         ' the coordinates.
-        GPX.WriteLine("<!-- This kml file produced by FIXIT4 from input starting coordinates on " & Ellipsoid & " projection with a block shift of " & EShift & " metres East and " & NShift & " metres North -->" & vbCrLf)
-        GPX.WriteLine(vbTab & "<Folder>" & vbCrLf & vbTab & vbTab & "<name>Waypoints</name>" & vbCrLf)
-        GPX.WriteLine("<Style id=""SM"">" & _
+        kmlWriter.WriteLine("<!-- This kml file produced by FIXIT4 from input starting coordinates on " & Ellipsoid & " projection with a block shift of " & EShift & " metres East and " & NShift & " metres North -->" & vbCrLf)
+        kmlWriter.WriteLine(vbTab & "<Folder>" & vbCrLf & vbTab & vbTab & "<name>Waypoints</name>" & vbCrLf)
+        kmlWriter.WriteLine("<Style id=""SM"">" & _
             "  <IconStyle> " & _
             " <Icon> " & _
             " <href>http://maps.google.com/mapfiles/kml/shapes/donut.png</href> " & _
             " </Icon>  " & _
             " </IconStyle>  " & _
             " </Style>")
-        GPX.WriteLine("<Style id=""FM"">" & _
+        kmlWriter.WriteLine("<Style id=""FM"">" & _
             "  <IconStyle> " & _
             " <Icon> " & _
             " <href>http://maps.google.com/mapfiles/kml/shapes/triangle.png</href> " & _
@@ -105,15 +105,15 @@ Partial Public Class frmFixit4
         ' First read the coordinates
 
         Do Until FileDone = True
-            Lastpt = instream.ReadLine   ' read the line of data
+            lineText = instream.ReadLine   ' read the line of data
             ' The body still runs once more after end of file; RTrim turns Nothing into an empty
             ' string, so no keyword matches on that last pass.
-            If Lastpt Is Nothing Then FileDone = True
-            Lastpt = RTrim(Lastpt)
-            keyword = UCase(Strings.Left(Lastpt, 3))
+            If lineText Is Nothing Then FileDone = True
+            lineText = RTrim(lineText)
+            keyword = UCase(Strings.Left(lineText, 3))
             ' END swallows the rest of the file, so the next ReadLine returns Nothing and the loop
             ' stops; lines after END are never read.
-            If keyword = "END" Then Lastpt = instream.ReadToEnd : Lastpt = ""
+            If keyword = "END" Then lineText = instream.ReadToEnd : lineText = ""
             lblStatus.Text = "Reading coordinates" + vbCrLf
             If keyword = "COO" Then
 
@@ -123,18 +123,18 @@ Partial Public Class frmFixit4
                 ' The arrays run from 0 to 1000 and index 0 is never used, so 1000 is the most
                 ' points allowed.
                 If NumPts > 1000 Then
-                    MessageBox.Show("TOO MANY POINTS for this program" + vbCrLf & Lastpt, "Problem:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("TOO MANY POINTS for this program" + vbCrLf & lineText, "Problem:", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     instream.Close()
-                    GPX.Close()
+                    kmlWriter.Close()
                     Exit Sub
                 End If
-                If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
-                    MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    instream.Close() : GPX.Close() : Exit Sub
+                If IsNumeric(Mid(lineText, 11, 5)) = False Then
+                    MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 11, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    instream.Close() : kmlWriter.Close() : Exit Sub
                 End If
                 ' EPntNo is Short, so a point number above 32767 raises an overflow and jumps to
                 ' ErrorHandler.
-                EPntNo(NumPts) = Mid(Lastpt, 11, 5)
+                EPntNo(NumPts) = Mid(lineText, 11, 5)
                 For I = 1 To NumPts - 1
                     ' A duplicate point only warns; both entries are kept and the count still
                     ' rises.
@@ -142,33 +142,33 @@ Partial Public Class frmFixit4
                 Next I
                 ' Fixed columns: point number 11-15, blank 16, header 17-19, flag 20, name 21-35,
                 ' blank 36, East 37-50, blank 51, North 52-65, height from 67.
-                If Mid(Lastpt, 16, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 16 should be blank") : instream.Close() : GPX.Close() : Exit Sub
+                If Mid(lineText, 16, 1) <> " " Then MessageBox.Show(lineText & "Probable error in this line, column 16 should be blank") : instream.Close() : kmlWriter.Close() : Exit Sub
                 HasHead = False
                 SDF = False
-                If Mid(Lastpt, 17, 3) <> "   " Then HasHead = True
-                If Mid(Lastpt, 20, 1) <> " " Then SDF = True
-                Pntk(NumPts) = Mid(Lastpt, 21, 15)
+                If Mid(lineText, 17, 3) <> "   " Then HasHead = True
+                If Mid(lineText, 20, 1) <> " " Then SDF = True
+                Pntk(NumPts) = Mid(lineText, 21, 15)
                 ' A blank name field, or the ID option, labels the point with its number instead.
-                If Pntk(NumPts) = "               " Or Pidno Then Pntk(NumPts) = EPntNo(NumPts)
+                If Pntk(NumPts) = "               " Or plotIdNumbers Then Pntk(NumPts) = EPntNo(NumPts)
                 ' An unescaped & makes the KML XML invalid; this only warns and the point is still
                 ' written.
                 If InStr(Pntk(NumPts), "&") > 0 Then MessageBox.Show("Point name " & Pntk(NumPts) & "contains an invalid & character for kml use, remove the & symbol")
                 Pntk(NumPts) = Trim(Pntk(NumPts))
-                If Len(Lastpt) < 36 Then MessageBox.Show("Coordinate values are blank. " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream.Close() : GPX.Close() : Exit Sub
-                If Mid(Lastpt, 36, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 36 should be blank") : instream.Close() : GPX.Close() : Exit Sub
+                If Len(lineText) < 36 Then MessageBox.Show("Coordinate values are blank. " & vbCrLf & "You need to enter approx or known coordinates for all points." & vbCrLf & "Line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream.Close() : kmlWriter.Close() : Exit Sub
+                If Mid(lineText, 36, 1) <> " " Then MessageBox.Show(lineText & "Probable error in this line, column 36 should be blank") : instream.Close() : kmlWriter.Close() : Exit Sub
                 ' The string field is converted to a number before EShift is added, giving a
                 ' numeric sum, e.g. "  350000.000" + 10 = 350010.
-                If Mid(Lastpt, 37, 14) <> "              " Then EP(NumPts) = Mid(Lastpt, 37, 14) + EShift
-                If Mid(Lastpt, 51, 1) <> " " Then MessageBox.Show(Lastpt & "Probable error in this line, column 51 should be blank") : instream.Close() : GPX.Close() : Exit Sub
-                If Mid(Lastpt, 52, 14) <> "              " Then NP(NumPts) = Mid(Lastpt, 52, 14) + NShift
+                If Mid(lineText, 37, 14) <> "              " Then EP(NumPts) = Mid(lineText, 37, 14) + EShift
+                If Mid(lineText, 51, 1) <> " " Then MessageBox.Show(lineText & "Probable error in this line, column 51 should be blank") : instream.Close() : kmlWriter.Close() : Exit Sub
+                If Mid(lineText, 52, 14) <> "              " Then NP(NumPts) = Mid(lineText, 52, 14) + NShift
                 ' If either East or North is blank, both become 0, which keeps the point out of
                 ' the to_geo conversion and off the map.
-                If Mid(Lastpt, 37, 14) = "              " Or Mid(Lastpt, 52, 14) = "              " Then EP(NumPts) = 0 : NP(NumPts) = 0
+                If Mid(lineText, 37, 14) = "              " Or Mid(lineText, 52, 14) = "              " Then EP(NumPts) = 0 : NP(NumPts) = 0
                 ' Height is read only when the line reaches column 67 and is rounded to whole
                 ' metres, e.g. 123.6 becomes 124.
-                If Len(Lastpt) > 66 Then ELht(NumPts) = Math.Round(CDbl(Mid(Lastpt, 67, 14)), 0)
+                If Len(lineText) > 66 Then ELht(NumPts) = Math.Round(CDbl(Mid(lineText, 67, 14)), 0)
                 KmlObs = CStr(EPntNo(NumPts)) & " " & Pntk(NumPts) & " " & EP(NumPts) & " " & NP(NumPts) & " " & ELht(NumPts)
-                If rudl = True Then
+                If roundLabels = True Then
                     KmlObs = CStr(EPntNo(NumPts)) & " " & Pntk(NumPts) & " " & Math.Round(EP(NumPts), 0) & " " & Math.Round(NP(NumPts), 0) & " " & ELht(NumPts)
                 End If
 
@@ -176,7 +176,7 @@ Partial Public Class frmFixit4
                 '   need to convert to Lat and longi for writing to KML file
 
                 Lati = 0 : Longi = 0
-                If EP(NumPts) > 200000 Then to_geo(Lati, Longi, MLine, Ellipsoid, EP(NumPts), NP(NumPts))
+                If EP(NumPts) > 200000 Then to_geo(Lati, Longi, zone, Ellipsoid, EP(NumPts), NP(NumPts))
 
                 '*************************************************************
                 '
@@ -196,13 +196,13 @@ Partial Public Class frmFixit4
                     ' A header code in columns 17-19 gives the triangle style, otherwise the donut
                     ' style; a flag in column 20 means no placemark is written.
                     If HasHead = True And SDF = False Then
-                        GPX.WriteLine("<Placemark> <name>" & _
+                        kmlWriter.WriteLine("<Placemark> <name>" & _
                                   Pntk(NumPts) & "</name> <description> " & KmlObs & _
                                   " </description> <styleUrl>FM</styleUrl> <Point> <coordinates>" & FN(Longi, 9, 5) & "," & FN(Lati, 9, 5) & "," & ELht(NumPts).ToString & "</coordinates> </Point> </Placemark>")
                     End If
 
                     If HasHead = False And SDF = False Then
-                        GPX.WriteLine("<Placemark> <name>" & _
+                        kmlWriter.WriteLine("<Placemark> <name>" & _
                                   Pntk(NumPts) & "</name> <description> " & KmlObs & _
                                   " </description> <styleUrl>SM</styleUrl> <Point> <coordinates>" & FN(Longi, 9, 5) & "," & FN(Lati, 9, 5) & "," & ELht(NumPts).ToString & "</coordinates> </Point> </Placemark>")
                     End If
@@ -225,7 +225,7 @@ Partial Public Class frmFixit4
         Loop
         ' The Waypoints folder is closed before any line folder opens, so the line folders sit
         ' beside it rather than inside it.
-        GPX.WriteLine("</Folder>" & vbCrLf)
+        kmlWriter.WriteLine("</Folder>" & vbCrLf)
         lblStatus.Text = lblStatus.Text & NumPts & " points read, converted and written to kml file" + vbCrLf
 
         instream.Close()
@@ -238,7 +238,7 @@ Partial Public Class frmFixit4
 
             'Re read the input file to draw the obs rays for distances only
 
-            GPX.WriteLine("<Folder>" & vbCrLf & "<name>Distance Lines</name>" & vbCrLf)
+            kmlWriter.WriteLine("<Folder>" & vbCrLf & "<name>Distance Lines</name>" & vbCrLf)
             ' A second reader rescans the file from the start, because the first one has already
             ' been closed.
             instream2 = New StreamReader(InFile)
@@ -246,43 +246,43 @@ Partial Public Class frmFixit4
             FileDone = False
 
             Do Until FileDone = True
-                Lastpt = instream2.ReadLine   ' read the line of data
-                If Lastpt Is Nothing Then FileDone = True
-                Lastpt = RTrim(Lastpt)
-                keyword = UCase(Strings.Left(Lastpt, 3))
-                If keyword = "END" Then Lastpt = instream2.ReadToEnd : Lastpt = ""
+                lineText = instream2.ReadLine   ' read the line of data
+                If lineText Is Nothing Then FileDone = True
+                lineText = RTrim(lineText)
+                keyword = UCase(Strings.Left(lineText, 3))
+                If keyword = "END" Then lineText = instream2.ReadToEnd : lineText = ""
 
 
                 ' The keyword is the first three characters, so two-letter codes are matched with
                 ' their space included.
                 If keyword = "H D" Or keyword = "S D" Then
-                    If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
-                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        instream2.Close() : GPX.Close() : Exit Sub
+                    If IsNumeric(Mid(lineText, 11, 5)) = False Then
+                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 11, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        instream2.Close() : kmlWriter.Close() : Exit Sub
                     End If
                     ' The to-point number sits in columns 16-20, next to the from-point in 11-15.
-                    If IsNumeric(Mid(Lastpt, 16, 5)) = False Then
-                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 16, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If IsNumeric(Mid(lineText, 16, 5)) = False Then
+                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 16, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         instream2.Close()
-                        GPX.Close()
+                        kmlWriter.Close()
                         Exit Sub
                     End If
-                    temp1 = Mid(Lastpt, 11, 5)
-                    temp2 = Mid(Lastpt, 16, 5)
+                    fromNo = Mid(lineText, 11, 5)
+                    toNo = Mid(lineText, 16, 5)
                     ' Identical from and to points would draw a zero-length line, so the export
                     ' stops here.
-                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : GPX.Close() : Exit Sub
+                    If fromNo = toNo Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & lineText, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : kmlWriter.Close() : Exit Sub
                     LineNum = LineNum + 1
-                    I = IntN(EPntNo, temp1, NumPts)
-                    ITo = IntN(EPntNo, temp2, NumPts)
-                    GPX.WriteLine(" <Placemark> <LineString> <coordinates> " & FN(LonP(I), 9, 5) & "," & FN(LatP(I), 9, 5) & "," & ELht(I).ToString & " " & _
+                    I = IntN(EPntNo, fromNo, NumPts)
+                    ITo = IntN(EPntNo, toNo, NumPts)
+                    kmlWriter.WriteLine(" <Placemark> <LineString> <coordinates> " & FN(LonP(I), 9, 5) & "," & FN(LatP(I), 9, 5) & "," & ELht(I).ToString & " " & _
                                   FN(LonP(ITo), 9, 5) & "," & FN(LatP(ITo), 9, 5) & "," & ELht(ITo).ToString & _
                                " </coordinates> </LineString> </Placemark>")
 
                 End If
             Loop
             lblStatus.Text = lblStatus.Text & vbCrLf & LineNum & " distances written to file"
-            GPX.WriteLine(vbCrLf & "</Folder>")
+            kmlWriter.WriteLine(vbCrLf & "</Folder>")
             instream2.Close()
             instream2.Dispose()
         End If
@@ -292,82 +292,81 @@ Partial Public Class frmFixit4
 
             'Re read the input file to draw the obs rays for all observations
 
-            GPX.WriteLine("<Folder>" & vbCrLf & "<name>Observed Lines</name>" & vbCrLf)
+            kmlWriter.WriteLine("<Folder>" & vbCrLf & "<name>Observed Lines</name>" & vbCrLf)
             instream2 = New StreamReader(InFile)
-            DistO2 = True
             FileDone = False
 
 
             Do Until FileDone = True
-                Lastpt = instream2.ReadLine   ' read the line of data
-                If Lastpt Is Nothing Then FileDone = True
-                Lastpt = RTrim(Lastpt)
-                keyword = UCase(Strings.Left(Lastpt, 3))
-                If keyword = "END" Then Lastpt = instream2.ReadToEnd : Lastpt = ""
+                lineText = instream2.ReadLine   ' read the line of data
+                If lineText Is Nothing Then FileDone = True
+                lineText = RTrim(lineText)
+                keyword = UCase(Strings.Left(lineText, 3))
+                If keyword = "END" Then lineText = instream2.ReadToEnd : lineText = ""
 
 
                 ' ZA is matched as "ZA " because every keyword is three characters long.
                 If keyword = "DIR" Or keyword = "ANG" Or keyword = "ZA " Or keyword = "ZEN" Or keyword = "AZI" Or keyword = "HEI" Or _
                 keyword = "H D" Or keyword = "HOR" Or keyword = "S D" Or keyword = "PBG" Then
-                    If IsNumeric(Mid(Lastpt, 11, 5)) = False Then
-                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 11, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        instream2.Close() : GPX.Close() : Exit Sub
+                    If IsNumeric(Mid(lineText, 11, 5)) = False Then
+                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 11, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        instream2.Close() : kmlWriter.Close() : Exit Sub
                     End If
-                    If IsNumeric(Mid(Lastpt, 16, 5)) = False Then
-                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(Lastpt, 16, 5) & vbCrLf & "In line: " & Lastpt, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If IsNumeric(Mid(lineText, 16, 5)) = False Then
+                        MessageBox.Show("Point numbers must be integers, problem with: " & Mid(lineText, 16, 5) & vbCrLf & "In line: " & lineText, "Problem with input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         instream2.Close()
-                        GPX.Close()
+                        kmlWriter.Close()
                         Exit Sub
                     End If
-                    temp1 = Mid(Lastpt, 11, 5)
-                    temp2 = Mid(Lastpt, 16, 5)
-                    If temp1 = temp2 Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & Lastpt, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : GPX.Close() : Exit Sub
+                    fromNo = Mid(lineText, 11, 5)
+                    toNo = Mid(lineText, 16, 5)
+                    If fromNo = toNo Then MessageBox.Show(" From and To are the same point ! " & vbCrLf & lineText, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error) : instream2.Close() : kmlWriter.Close() : Exit Sub
                     LineNum = LineNum + 1
-                    I = IntN(EPntNo, temp1, NumPts)
-                    ITo = IntN(EPntNo, temp2, NumPts)
-                    GPX.WriteLine(" <Placemark> <LineString> <coordinates> " & FN(LonP(I), 9, 5) & "," & FN(LatP(I), 9, 5) & "," & ELht(I).ToString & " " & _
+                    I = IntN(EPntNo, fromNo, NumPts)
+                    ITo = IntN(EPntNo, toNo, NumPts)
+                    kmlWriter.WriteLine(" <Placemark> <LineString> <coordinates> " & FN(LonP(I), 9, 5) & "," & FN(LatP(I), 9, 5) & "," & ELht(I).ToString & " " & _
                                   FN(LonP(ITo), 9, 5) & "," & FN(LatP(ITo), 9, 5) & "," & ELht(ITo).ToString & _
                                " </coordinates> </LineString> </Placemark>")
 
                 End If
             Loop
             lblStatus.Text = lblStatus.Text & vbCrLf & LineNum & " obs written to file"
-            GPX.WriteLine(vbCrLf & "</Folder>")
+            kmlWriter.WriteLine(vbCrLf & "</Folder>")
             instream2.Close()
             instream2.Dispose()
         End If
 
-        GPX.WriteLine(" </Document>")
+        kmlWriter.WriteLine(" </Document>")
 
-        GPX.WriteLine("</kml>")
+        kmlWriter.WriteLine("</kml>")
 
 
         If Xout Then
 
-            GPX.WriteLine("  ")
-            GPX.WriteLine("<!--  -----------------   GPX follows, delete any pts at 0 lat 0 lon, the real points are further below -------------------- -->")
-            GPX.WriteLine("  ")
+            kmlWriter.WriteLine("  ")
+            kmlWriter.WriteLine("<!--  -----------------   GPX follows, delete any pts at 0 lat 0 lon, the real points are further below -------------------- -->")
+            kmlWriter.WriteLine("  ")
 
 
-            GPX.Write(txtOut.Text)
-            GPX.WriteLine("  </gpx>")
+            kmlWriter.Write(txtOut.Text)
+            kmlWriter.WriteLine("  </gpx>")
         End If
 
         lblStatus.Text = lblStatus.Text & vbCrLf & " Finished"
         ' Closing the writer flushes the buffered output to the kml file.
-        GPX.Close()  ' close the kml file
-        GPX.Dispose()
+        kmlWriter.Close()  ' close the kml file
+        kmlWriter.Dispose()
 
         Exit Sub
 
 ErrorHandler:
-        ' Lastpt holds the line being read when the error happened, so the message shows where in
+        ' lineText holds the line being read when the error happened, so the message shows where in
         ' the input file to look.
-        MessageBox.Show("Possible error in input file or error with parameters or datum" & vbCrLf & "Current input file line: " & vbCrLf & Lastpt & vbCrLf & "If you can find no errors in input file close FIXIT and try again" & vbCrLf & "Perhaps try SIM mode, or seek help :-) ", "LS sub error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        If Roff Then instream.Close()
-        If Roff Then instream.Dispose()
-        If GPX IsNot Nothing Then GPX.Close()
-        If GPX IsNot Nothing Then GPX.Dispose()
+        MessageBox.Show("Possible error in input file or error with parameters or datum" & vbCrLf & "Current input file line: " & vbCrLf & lineText & vbCrLf & "If you can find no errors in input file close FIXIT and try again" & vbCrLf & "Perhaps try SIM mode, or seek help :-) ", "LS sub error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If instreamOpen Then instream.Close()
+        If instreamOpen Then instream.Dispose()
+        If kmlWriter IsNot Nothing Then kmlWriter.Close()
+        If kmlWriter IsNot Nothing Then kmlWriter.Dispose()
         If instream2 IsNot Nothing Then instream2.Close()
         Exit Sub
     End Sub

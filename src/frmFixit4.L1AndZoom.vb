@@ -472,7 +472,7 @@ ErrorHandler:
 
         Dim inLine As String
         Dim c As Integer   ' c for counter
-        Dim RocksLine As String
+        Dim lineText As String
         Dim zoomV As Single = CSng(txtsf.Text)
         Dim StartE, EndE As Single
         ' Each coordinate p becomes 2p - Xmax/2, which keeps the screen centre fixed. For example,
@@ -488,39 +488,39 @@ ErrorHandler:
         For c = 4 To numPLines
             'Gather the first chanacter of each list, 1 per line of text
             'If text file contains extra info, make Pan preserve the label
-            RocksLine = PlanLines(c)
+            lineText = PlanLines(c)
             ' Records are fixed-width. The prefix is 3, 7, 17 or 3 characters for L, N, P and C
             ' records, followed by 10-character coordinate fields. Records starting with any other
             ' character are not changed.
-            inLine = Microsoft.VisualBasic.Left(RocksLine, 1)
+            inLine = Microsoft.VisualBasic.Left(lineText, 1)
 
             If inLine = "L" Then '
                 'to direct to the plot file L100CAR.PLT
-                StartE = CSng(Mid(RocksLine, 4, 10)) * 2 - OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10)) * 2 - OStartN
-                EndE = CSng(Mid(RocksLine, 24, 10)) * 2 - OStartE
-                EndN = CSng(Mid(RocksLine, 34, 10)) * 2 - OStartN
+                StartE = CSng(Mid(lineText, 4, 10)) * 2 - OStartE
+                StartN = CSng(Mid(lineText, 14, 10)) * 2 - OStartN
+                EndE = CSng(Mid(lineText, 24, 10)) * 2 - OStartE
+                EndN = CSng(Mid(lineText, 34, 10)) * 2 - OStartN
                 ' The prefix is kept and the fields are rebuilt at the same offsets. FN must
                 ' return 10 characters here, or the next zoom or pan reads the wrong columns.
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
             End If
             If inLine = "N" Then '
                 'to direct to the plot file LooseStoneAddress.PLT
-                StartE = CSng(Mid(RocksLine, 8, 10)) * 2 - OStartE
-                StartN = CSng(Mid(RocksLine, 18, 10)) * 2 - OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 8, 10)) * 2 - OStartE
+                StartN = CSng(Mid(lineText, 18, 10)) * 2 - OStartN
+                PlanLines(c) = Mid(lineText, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "P" Then '
                 'to direct to the plot file InterestPointAddress.PLT
-                StartE = CSng(Mid(RocksLine, 18, 10)) * 2 - OStartE
-                StartN = CSng(Mid(RocksLine, 28, 10)) * 2 - OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 18, 10)) * 2 - OStartE
+                StartN = CSng(Mid(lineText, 28, 10)) * 2 - OStartN
+                PlanLines(c) = Mid(lineText, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "C" Then '
                 'to direct to the plot file ControlStationCoord.PLT 3row title
-                StartE = CSng(Mid(RocksLine, 4, 10)) * 2 - OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10)) * 2 - OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 4, 10)) * 2 - OStartE
+                StartN = CSng(Mid(lineText, 14, 10)) * 2 - OStartN
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
 
         Next c
@@ -544,7 +544,7 @@ ErrorHandler:
 
         Dim inLine As String
         Dim c As Integer   ' c for counter
-        Dim RocksLine As String
+        Dim lineText As String
         Dim zoomV As Single = CSng(txtsf.Text)
         Dim StartE, EndE As Single
         ' Each coordinate p becomes p/2 + Xmax/4, which again keeps the centre fixed. With Xmax =
@@ -560,34 +560,34 @@ ErrorHandler:
         For c = 4 To numPLines
             'Gather the first chanacter of each list, 1 per line of text
             'If text file contains extra info, make Pan preserve the label
-            RocksLine = PlanLines(c)
-            inLine = Microsoft.VisualBasic.Left(RocksLine, 1)
+            lineText = PlanLines(c)
+            inLine = Microsoft.VisualBasic.Left(lineText, 1)
 
             If inLine = "L" Then '
                 'to direct to the plot file L100CAR.PLT
-                StartE = CSng(Mid(RocksLine, 4, 10)) / 2 + OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10)) / 2 + OStartN
-                EndE = CSng(Mid(RocksLine, 24, 10)) / 2 + OStartE
-                EndN = CSng(Mid(RocksLine, 34, 10)) / 2 + OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
+                StartE = CSng(Mid(lineText, 4, 10)) / 2 + OStartE
+                StartN = CSng(Mid(lineText, 14, 10)) / 2 + OStartN
+                EndE = CSng(Mid(lineText, 24, 10)) / 2 + OStartE
+                EndN = CSng(Mid(lineText, 34, 10)) / 2 + OStartN
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
             End If
             If inLine = "N" Then '
                 'to direct to the plot file LooseStoneAddress.PLT
-                StartE = CSng(Mid(RocksLine, 8, 10)) / 2 + OStartE
-                StartN = CSng(Mid(RocksLine, 18, 10)) / 2 + OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 8, 10)) / 2 + OStartE
+                StartN = CSng(Mid(lineText, 18, 10)) / 2 + OStartN
+                PlanLines(c) = Mid(lineText, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "P" Then '
                 'to direct to the plot file InterestPointAddress.PLT
-                StartE = CSng(Mid(RocksLine, 18, 10)) / 2 + OStartE
-                StartN = CSng(Mid(RocksLine, 28, 10)) / 2 + OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 18, 10)) / 2 + OStartE
+                StartN = CSng(Mid(lineText, 28, 10)) / 2 + OStartN
+                PlanLines(c) = Mid(lineText, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "C" Then '
                 'to direct to the plot file ControlStationCoord.PLT 3row title
-                StartE = CSng(Mid(RocksLine, 4, 10)) / 2 + OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10)) / 2 + OStartN
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 4, 10)) / 2 + OStartE
+                StartN = CSng(Mid(lineText, 14, 10)) / 2 + OStartN
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
 
         Next c
@@ -608,7 +608,7 @@ ErrorHandler:
 
         Dim inLine As String
         Dim c As Integer   ' c for counter
-        Dim RocksLine As String
+        Dim lineText As String
         Dim StartE, EndE As Single
         ' Panning shifts only the east coordinates, by half the screen: with Xmax = 800, 600
         ' becomes 200. Northings are written back unchanged.
@@ -621,34 +621,34 @@ ErrorHandler:
             'Gather the first chanacter of each list, 1 per line of text
             'If text file contains extra info, make Pan preserve the label
 
-            RocksLine = PlanLines(c)
-            inLine = Microsoft.VisualBasic.Left(RocksLine, 1)
+            lineText = PlanLines(c)
+            inLine = Microsoft.VisualBasic.Left(lineText, 1)
 
             If inLine = "L" Then '
                 'to direct to the plot file L100CAR.PLT
-                StartE = CSng(Mid(RocksLine, 4, 10)) - OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10))
-                EndE = CSng(Mid(RocksLine, 24, 10)) - OStartE
-                EndN = CSng(Mid(RocksLine, 34, 10))
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
+                StartE = CSng(Mid(lineText, 4, 10)) - OStartE
+                StartN = CSng(Mid(lineText, 14, 10))
+                EndE = CSng(Mid(lineText, 24, 10)) - OStartE
+                EndN = CSng(Mid(lineText, 34, 10))
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3) & FN(EndE, 10, 3) & FN(EndN, 10, 3)
             End If
             If inLine = "N" Then '
                 'to direct to the plot file LooseStoneAddress.PLT
-                StartE = CSng(Mid(RocksLine, 8, 10)) - OStartE
-                StartN = CSng(Mid(RocksLine, 18, 10))
-                PlanLines(c) = Mid(RocksLine, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 8, 10)) - OStartE
+                StartN = CSng(Mid(lineText, 18, 10))
+                PlanLines(c) = Mid(lineText, 1, 7) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "P" Then '
                 'to direct to the plot file InterestPointAddress.PLT
-                StartE = CSng(Mid(RocksLine, 18, 10)) - OStartE
-                StartN = CSng(Mid(RocksLine, 28, 10))
-                PlanLines(c) = Mid(RocksLine, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 18, 10)) - OStartE
+                StartN = CSng(Mid(lineText, 28, 10))
+                PlanLines(c) = Mid(lineText, 1, 17) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
             If inLine = "C" Then '
                 'to direct to the plot file ControlStationCoord.PLT 3row title
-                StartE = CSng(Mid(RocksLine, 4, 10)) - OStartE
-                StartN = CSng(Mid(RocksLine, 14, 10))
-                PlanLines(c) = Mid(RocksLine, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
+                StartE = CSng(Mid(lineText, 4, 10)) - OStartE
+                StartN = CSng(Mid(lineText, 14, 10))
+                PlanLines(c) = Mid(lineText, 1, 3) & FN(StartE, 10, 3) & FN(StartN, 10, 3)
             End If
 
         Next c

@@ -22,8 +22,8 @@ Partial Public Class frmFixit4
         Dim difFlag, dsdFound, edmFlag, eigFlag, atEnd As Boolean
         Dim idx As Short
         Dim joinFlag, l1Flag As Boolean
-        Dim adjSingle As Single
-        Dim adjShort As Short
+        Dim maxVs As Single
+        Dim maxVsObs As Short
         Dim misFlag As Boolean
         Dim dof, nObs, nOrient, nPts, nAng, nAzi, nCoordParams, nHei, nDir, nEpp, nFixedE, nFixedH, nFixedN, nHorDist, nHpp, nNpp, nPbg, nSlope, nDatumParams, nZa As Short
         Dim simFlag As Boolean
@@ -32,14 +32,14 @@ Partial Public Class frmFixit4
         Dim warnedSameCoords, warnedFormat, warnedLongZa As Boolean
         Dim dumpPlanCodes As Boolean = False
         Dim axisRoot As Single
-        Dim bMatrix(,) As Double
+        Dim designMatrix(,) As Double
         Dim obsArc() As Short
         Dim fromInt As Short
         Dim arcToChord As Double
         Dim obsFrom() As Short
         Dim varSum As Single
         Dim obsBack() As Short
-        Dim mVector() As Double
+        Dim misclosures() As Double
         Dim code As String
         Dim dirCount() As Short
         Dim covEN As Single
@@ -47,7 +47,7 @@ Partial Public Class frmFixit4
         Dim slopeApprox, horDistSq As Double
         Dim decimals As Short
         Dim degToRad As Double
-        Dim agVector(), eastings() As Double
+        Dim corrections(), eastings() As Double
         Dim paramE() As Short
         Dim firstTitle As Boolean
         Dim fixedE(), fixedH(), fixedN() As Boolean
@@ -88,7 +88,6 @@ Partial Public Class frmFixit4
         Dim orientFlags(,) As Boolean
         Dim ptNum() As Short
         Dim ellBearing As Single
-        Dim extraArrayA(), extraArrayB(), extraArrayC() As Double
         Dim orientParam(,) As Short
         Dim outputOpened As Boolean
         Dim plotPoint() As Boolean
@@ -99,7 +98,7 @@ Partial Public Class frmFixit4
         ReDim ptNum(200)
         ReDim obsCount(200)
         ReDim obsFrom(750)
-        Dim dpMatrix(,) As Double
+        Dim qxxMatrix(,) As Double
         Dim conf1D, conf2D As Double
         Dim obsSd() As Double
         Dim sd, seconds As Double
@@ -108,7 +107,7 @@ Partial Public Class frmFixit4
         Dim semiMajor, semiMinor As Single
         Dim startTime As Date
         Dim plotWidth, scaleX, scaleY As Single
-        Dim eeVector() As Double
+        Dim rhsVector() As Double
         Dim toInt As Short
         Dim obsTo(750) As Short
         ReDim obsBack(750)
@@ -125,13 +124,13 @@ Partial Public Class frmFixit4
         ReDim htOffset(750)
         ReDim htMean(750)
         ReDim obsSd(750)
-        ReDim dpMatrix(400, 400)
+        ReDim qxxMatrix(400, 400)
         ReDim covMatrix(400, 400)
-        ReDim eeVector(400)
+        ReDim rhsVector(400)
         ReDim orientValues(100, 200)
-        ReDim agVector(400)
-        ReDim bMatrix(752, 402)
-        ReDim mVector(750)
+        ReDim corrections(400)
+        ReDim designMatrix(752, 402)
+        ReDim misclosures(750)
         ReDim orientFlags(100, 200)
         ReDim plotPoint(200)
         ReDim fixedE(200)
@@ -147,9 +146,6 @@ Partial Public Class frmFixit4
         ReDim paramE(200)
         ReDim paramN(200)
         ReDim paramH(200)
-        ReDim extraArrayA(200)
-        ReDim extraArrayC(200)
-        ReDim extraArrayB(200)
         ' Any runtime error from here on jumps to L0, including the conversion errors CShort
         ' and CDbl raise on malformed columns. Many input checks below only warn and rely on
         ' this handler to stop the run.
@@ -1619,7 +1615,7 @@ Partial Public Class frmFixit4
         End If
         ' Only do the main LS solution here if we are not doing a simulation solution
         If Not simFlag And CInt(txtMaxIter.Text) > 0 Then
-            ADJUST(nObs, nPts, nParams, dof, nOrient, ptNum, obsFrom, obsTo, obsBack, orientParam, obsType, eastings, northings, heights, obsValue, htOffset, htMean, obsSd, covMatrix, eeVector, orientValues, agVector, fixCode, fixedE, fixedN, fixedH, orientFlags, obsArc, dpMatrix, plotX, plotY, MinE, MaxN, sfpixperm, ptLabel, ptRemark, obsLabel, edmFlag, paramE, paramN, paramH, nCoordParams, difFlag, nPbg, eigFlag, noiseValue, l1Flag, varFactor, cadFlag, nPlanLines, PlanLines, bMatrix, mVector, nHorDist, nDatumParams, adjShort, adjSingle)
+            ADJUST(nObs, nPts, nParams, dof, nOrient, ptNum, obsFrom, obsTo, obsBack, orientParam, obsType, eastings, northings, heights, obsValue, htOffset, htMean, obsSd, covMatrix, rhsVector, orientValues, corrections, fixCode, fixedE, fixedN, fixedH, orientFlags, obsArc, qxxMatrix, plotX, plotY, MinE, MaxN, sfpixperm, ptLabel, ptRemark, obsLabel, edmFlag, paramE, paramN, paramH, nCoordParams, difFlag, nPbg, eigFlag, noiseValue, l1Flag, varFactor, cadFlag, nPlanLines, PlanLines, designMatrix, misclosures, nHorDist, nDatumParams, maxVsObs, maxVs)
         End If
         ' ADJUST and SIMULATE write their results into txtOut, which is copied here in one
         ' block.

@@ -252,11 +252,11 @@ pcout:
         ' back along the line.
         Xang = atan2d(Xfrom - Xto, Yfrom - Yto)
         ' find co-ord of bar with angle harrowangle
-        Dim pi As Double = Math.Atan(1) / 45
-        X1 = Xto + barlength * Math.Sin((Xang + harrowangle) * pi)
-        Y1 = Yto + barlength * Math.Cos((Xang + harrowangle) * pi)
-        X2 = Xto + barlength * Math.Sin((Xang - harrowangle) * pi)
-        Y2 = Yto + barlength * Math.Cos((Xang - harrowangle) * pi)
+        Dim d2r As Double = Math.Atan(1) / 45
+        X1 = Xto + barlength * Math.Sin((Xang + harrowangle) * d2r)
+        Y1 = Yto + barlength * Math.Cos((Xang + harrowangle) * d2r)
+        X2 = Xto + barlength * Math.Sin((Xang - harrowangle) * d2r)
+        Y2 = Yto + barlength * Math.Cos((Xang - harrowangle) * d2r)
         numPLines += 1
         ' The fields must each be 10 characters so they land at the columns rePlot reads (4, 14,
         ' 24, 34).

@@ -12,9 +12,9 @@ Partial Public Class frmFixit4
 
         Dim NumPtsPerObs() As Integer, ParOb() As Double
         Dim len2, len, lenBS As Double
-        Dim z_At As Integer, tempStr As String
-        Dim z_to As Integer, PB_Backsight As Integer, z_AOB_From, z_AOB_Backsight, obscount As Integer
-        Dim EDMtype As Double
+        Dim atPoint As Integer, tempStr As String
+        Dim toPoint As Integer, arcNo As Integer, bsPoint, iParam, obscount As Integer
+        Dim obsValue As Double
         Dim StdDev As Double, ObsType As String
         Dim DEY, TotalR, DEX, temp3, DEY1, DEX1, DEZ As Double
         Dim nXRed, nYRed, nYRow, nXCol, ind, ir, ic As Integer
@@ -72,11 +72,11 @@ Partial Public Class frmFixit4
         ' These copies are read only when building D; in 1D they are filled but D is not built.
         If chkDump.Checked Or Nreduce Then
             'fill in holding matrices
-            For z_At = 1 To NPT
+            For atPoint = 1 To NPT
 
-                OEE(z_At) = Ee(z_At)
-                [ON](z_At) = N(z_At)
-                OH(z_At) = H(z_At)
+                OEE(atPoint) = Ee(atPoint)
+                [ON](atPoint) = N(atPoint)
+                OH(atPoint) = H(atPoint)
             Next
         End If
 
@@ -96,27 +96,27 @@ Partial Public Class frmFixit4
                 ' northing. EPrm/NPrm must number the parameters the same way, or the datum lands
                 ' on the wrong unknowns. Column 1 is the rotation (ON, -OEE); columns 2 and 3 are
                 ' the two shifts.
-                For z_At = 1 To NPT
-                    DDt(2 * z_At - 1, 1) = [ON](z_At) / 1000.0#
-                    DDt(2 * z_At - 1, 2) = 1.0#
-                    DDt(2 * z_At - 1, 3) = 0.0#
-                    If chkDump.Checked Then txtOut.Text = txtOut.Text & z_At & " " & DDt(2 * z_At - 1, 1) & "  " & DDt(2 * z_At - 1, 2) & "  " & DDt(2 * z_At - 1, 3) & vbCrLf
+                For atPoint = 1 To NPT
+                    DDt(2 * atPoint - 1, 1) = [ON](atPoint) / 1000.0#
+                    DDt(2 * atPoint - 1, 2) = 1.0#
+                    DDt(2 * atPoint - 1, 3) = 0.0#
+                    If chkDump.Checked Then txtOut.Text = txtOut.Text & atPoint & " " & DDt(2 * atPoint - 1, 1) & "  " & DDt(2 * atPoint - 1, 2) & "  " & DDt(2 * atPoint - 1, 3) & vbCrLf
 
-                    DDt(2 * z_At, 1) = -OEE(z_At) / 1000.0#
-                    DDt(2 * z_At, 2) = 0.0#
-                    DDt(2 * z_At, 3) = 1.0#
-                    If chkDump.Checked Then txtOut.Text = txtOut.Text & z_At & " " & DDt(2 * z_At, 1) & "  " & DDt(2 * z_At, 2) & "  " & DDt(2 * z_At, 3) & vbCrLf
-                Next z_At
+                    DDt(2 * atPoint, 1) = -OEE(atPoint) / 1000.0#
+                    DDt(2 * atPoint, 2) = 0.0#
+                    DDt(2 * atPoint, 3) = 1.0#
+                    If chkDump.Checked Then txtOut.Text = txtOut.Text & atPoint & " " & DDt(2 * atPoint, 1) & "  " & DDt(2 * atPoint, 2) & "  " & DDt(2 * atPoint, 3) & vbCrLf
+                Next atPoint
 
                 ' Unknowns after the coordinates, such as orientations and EDM terms, get zero
                 ' rows, so the datum constrains coordinates only.
                 If (NX > 2 * NPT) Then
-                    For z_AOB_Backsight = 2 * NPT + 1 To NX
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
-                        If chkDump.Checked Then txtOut.Text = txtOut.Text & z_AOB_Backsight & " " & DDt(z_AOB_Backsight, 1) & "  " & DDt(z_AOB_Backsight, 2) & "  " & DDt(z_AOB_Backsight, 3) & vbCrLf
-                    Next z_AOB_Backsight
+                    For iParam = 2 * NPT + 1 To NX
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
+                        If chkDump.Checked Then txtOut.Text = txtOut.Text & iParam & " " & DDt(iParam, 1) & "  " & DDt(iParam, 2) & "  " & DDt(iParam, 3) & vbCrLf
+                    Next iParam
 
                 End If
             End If    '3 parameter transformation
@@ -126,31 +126,31 @@ Partial Public Class frmFixit4
 
                 ' Column 1 is scale (OEE, ON), column 2 rotation (ON, -OEE), and columns 3 and 4
                 ' the two shifts.
-                For z_At = 1 To NPT
+                For atPoint = 1 To NPT
 
-                    DDt(2 * z_At - 1, 1) = OEE(z_At) / 1000.0#
-                    DDt(2 * z_At - 1, 2) = [ON](z_At) / 1000.0#
-                    DDt(2 * z_At - 1, 3) = 1.0#
-                    DDt(2 * z_At - 1, 4) = 0.0#
-                    If chkDump.Checked Then txtOut.Text = txtOut.Text & z_At & " " & DDt(2 * z_At - 1, 1) & "  " & DDt(2 * z_At - 1, 2) & "  " & DDt(2 * z_At - 1, 3) & "  " & DDt(2 * z_At - 1, 4) & "  " & vbCrLf
+                    DDt(2 * atPoint - 1, 1) = OEE(atPoint) / 1000.0#
+                    DDt(2 * atPoint - 1, 2) = [ON](atPoint) / 1000.0#
+                    DDt(2 * atPoint - 1, 3) = 1.0#
+                    DDt(2 * atPoint - 1, 4) = 0.0#
+                    If chkDump.Checked Then txtOut.Text = txtOut.Text & atPoint & " " & DDt(2 * atPoint - 1, 1) & "  " & DDt(2 * atPoint - 1, 2) & "  " & DDt(2 * atPoint - 1, 3) & "  " & DDt(2 * atPoint - 1, 4) & "  " & vbCrLf
 
 
-                    DDt(2 * z_At, 1) = [ON](z_At) / 1000.0#
-                    DDt(2 * z_At, 2) = -OEE(z_At) / 1000.0#
-                    DDt(2 * z_At, 3) = 0.0#
-                    DDt(2 * z_At, 4) = 1.0#
-                    If chkDump.Checked Then txtOut.Text = txtOut.Text & z_At & " " & DDt(2 * z_At, 1) & "  " & DDt(2 * z_At, 2) & "  " & DDt(2 * z_At, 3) & "  " & DDt(2 * z_At, 4) & vbCrLf
-                Next z_At
+                    DDt(2 * atPoint, 1) = [ON](atPoint) / 1000.0#
+                    DDt(2 * atPoint, 2) = -OEE(atPoint) / 1000.0#
+                    DDt(2 * atPoint, 3) = 0.0#
+                    DDt(2 * atPoint, 4) = 1.0#
+                    If chkDump.Checked Then txtOut.Text = txtOut.Text & atPoint & " " & DDt(2 * atPoint, 1) & "  " & DDt(2 * atPoint, 2) & "  " & DDt(2 * atPoint, 3) & "  " & DDt(2 * atPoint, 4) & vbCrLf
+                Next atPoint
 
 
                 If (NX > 2 * NPT) Then
-                    For z_AOB_Backsight = 2 * NPT + 1 To NX
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
-                        DDt(z_AOB_Backsight, 4) = 0.0#
-                        If chkDump.Checked Then txtOut.Text = txtOut.Text & z_AOB_Backsight & " " & DDt(z_AOB_Backsight, 1) & "  " & DDt(z_AOB_Backsight, 2) & "  " & DDt(z_AOB_Backsight, 3) & "  " & DDt(z_AOB_Backsight, 4) & vbCrLf
-                    Next z_AOB_Backsight
+                    For iParam = 2 * NPT + 1 To NX
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
+                        DDt(iParam, 4) = 0.0#
+                        If chkDump.Checked Then txtOut.Text = txtOut.Text & iParam & " " & DDt(iParam, 1) & "  " & DDt(iParam, 2) & "  " & DDt(iParam, 3) & "  " & DDt(iParam, 4) & vbCrLf
+                    Next iParam
                 End If
 
             End If  '4 parameter transformation
@@ -162,104 +162,104 @@ Partial Public Class frmFixit4
 
                 ' Three shifts only. Rows 3i-2, 3i-1 and 3i are point i's easting, northing and
                 ' height parameters.
-                For z_At = 1 To NPT
+                For atPoint = 1 To NPT
 
-                    DDt(3 * z_At - 2, 1) = 1.0#
-                    DDt(3 * z_At - 2, 2) = 0.0#
-                    DDt(3 * z_At - 2, 3) = 0.0#
+                    DDt(3 * atPoint - 2, 1) = 1.0#
+                    DDt(3 * atPoint - 2, 2) = 0.0#
+                    DDt(3 * atPoint - 2, 3) = 0.0#
 
-                    DDt(3 * z_At - 1, 1) = 0.0#
-                    DDt(3 * z_At - 1, 2) = 1.0#
-                    DDt(3 * z_At - 1, 3) = 0.0#
+                    DDt(3 * atPoint - 1, 1) = 0.0#
+                    DDt(3 * atPoint - 1, 2) = 1.0#
+                    DDt(3 * atPoint - 1, 3) = 0.0#
 
-                    DDt(3 * z_At, 1) = 0.0#
-                    DDt(3 * z_At, 2) = 0.0#
-                    DDt(3 * z_At, 3) = 1.0#
+                    DDt(3 * atPoint, 1) = 0.0#
+                    DDt(3 * atPoint, 2) = 0.0#
+                    DDt(3 * atPoint, 3) = 1.0#
 
-                Next z_At
+                Next atPoint
 
                 If (NX > 3 * NPT) Then
-                    For z_AOB_Backsight = 3 * NPT + 1 To NX
+                    For iParam = 3 * NPT + 1 To NX
 
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
 
-                    Next z_AOB_Backsight
+                    Next iParam
                 End If
 
             End If    '3 parameter transformation
 
             If numTransParams = 4 Then
 
-                For z_At = 1 To NPT
+                For atPoint = 1 To NPT
 
                     ' Rotation about the vertical (ON, -OEE, 0), then three shifts.
-                    DDt(3 * z_At - 2, 1) = [ON](z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 2) = 1.0#
-                    DDt(3 * z_At - 2, 3) = 0.0#
-                    DDt(3 * z_At - 2, 4) = 0.0#
+                    DDt(3 * atPoint - 2, 1) = [ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 2) = 1.0#
+                    DDt(3 * atPoint - 2, 3) = 0.0#
+                    DDt(3 * atPoint - 2, 4) = 0.0#
 
-                    DDt(3 * z_At - 1, 1) = -OEE(z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 2) = 0.0#
-                    DDt(3 * z_At - 1, 3) = 1.0#
-                    DDt(3 * z_At - 1, 4) = 0.0#
+                    DDt(3 * atPoint - 1, 1) = -OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 2) = 0.0#
+                    DDt(3 * atPoint - 1, 3) = 1.0#
+                    DDt(3 * atPoint - 1, 4) = 0.0#
 
-                    DDt(3 * z_At, 1) = 0.0#
-                    DDt(3 * z_At, 2) = 0.0#
-                    DDt(3 * z_At, 3) = 0.0#
-                    DDt(3 * z_At, 4) = 1.0#
+                    DDt(3 * atPoint, 1) = 0.0#
+                    DDt(3 * atPoint, 2) = 0.0#
+                    DDt(3 * atPoint, 3) = 0.0#
+                    DDt(3 * atPoint, 4) = 1.0#
 
-                Next z_At
+                Next atPoint
 
                 If (NX > 3 * NPT) Then
-                    For z_AOB_Backsight = 3 * NPT + 1 To NX
+                    For iParam = 3 * NPT + 1 To NX
 
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
-                        DDt(z_AOB_Backsight, 4) = 0.0#
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
+                        DDt(iParam, 4) = 0.0#
 
-                    Next z_AOB_Backsight
+                    Next iParam
                 End If
             End If  '4 parameter transformation
 
 
             If numTransParams = 5 Then
 
-                For z_At = 1 To NPT
+                For atPoint = 1 To NPT
 
                     ' Scale (OEE, ON, OH), rotation about the vertical (ON, -OEE, 0), then three
                     ' shifts.
-                    DDt(3 * z_At - 2, 1) = OEE(z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 2) = [ON](z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 3) = 1.0#
-                    DDt(3 * z_At - 2, 4) = 0.0#
-                    DDt(3 * z_At - 2, 5) = 0.0#
+                    DDt(3 * atPoint - 2, 1) = OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 2) = [ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 3) = 1.0#
+                    DDt(3 * atPoint - 2, 4) = 0.0#
+                    DDt(3 * atPoint - 2, 5) = 0.0#
 
-                    DDt(3 * z_At - 1, 1) = [ON](z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 2) = -OEE(z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 3) = 0.0#
-                    DDt(3 * z_At - 1, 4) = 1.0#
-                    DDt(3 * z_At - 1, 5) = 0.0#
+                    DDt(3 * atPoint - 1, 1) = [ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 2) = -OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 3) = 0.0#
+                    DDt(3 * atPoint - 1, 4) = 1.0#
+                    DDt(3 * atPoint - 1, 5) = 0.0#
 
-                    DDt(3 * z_At, 1) = OH(z_At) / 1000.0#
-                    DDt(3 * z_At, 2) = 0.0#
-                    DDt(3 * z_At, 3) = 0.0#
-                    DDt(3 * z_At, 4) = 0.0#
-                    DDt(3 * z_At, 5) = 1.0#
-                Next z_At
+                    DDt(3 * atPoint, 1) = OH(atPoint) / 1000.0#
+                    DDt(3 * atPoint, 2) = 0.0#
+                    DDt(3 * atPoint, 3) = 0.0#
+                    DDt(3 * atPoint, 4) = 0.0#
+                    DDt(3 * atPoint, 5) = 1.0#
+                Next atPoint
 
                 If (NX > 3 * NPT) Then
-                    For z_AOB_Backsight = 3 * NPT + 1 To NX
+                    For iParam = 3 * NPT + 1 To NX
 
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
-                        DDt(z_AOB_Backsight, 4) = 0.0#
-                        DDt(z_AOB_Backsight, 5) = 0.0#
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
+                        DDt(iParam, 4) = 0.0#
+                        DDt(iParam, 5) = 0.0#
 
-                    Next z_AOB_Backsight
+                    Next iParam
                 End If
 
             End If  '5 parameter transformation
@@ -267,49 +267,49 @@ Partial Public Class frmFixit4
 
             If numTransParams = 7 Then
 
-                For z_At = 1 To NPT
+                For atPoint = 1 To NPT
 
                     ' Column 1 is scale (OEE, ON, OH). Column 2 is rotation about the easting axis
                     ' (0, OH, -ON), column 3 about the northing axis (-OH, 0, OEE), and column 4
                     ' about the vertical (ON, -OEE, 0). Columns 5 to 7 are the three shifts. DDt
                     ' has 7 columns, the largest count handled.
-                    DDt(3 * z_At - 2, 1) = OEE(z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 2) = 0.0#
-                    DDt(3 * z_At - 2, 3) = -OH(z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 4) = [ON](z_At) / 1000.0#
-                    DDt(3 * z_At - 2, 5) = 1.0#
-                    DDt(3 * z_At - 2, 6) = 0.0#
-                    DDt(3 * z_At - 2, 7) = 0.0#
+                    DDt(3 * atPoint - 2, 1) = OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 2) = 0.0#
+                    DDt(3 * atPoint - 2, 3) = -OH(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 4) = [ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint - 2, 5) = 1.0#
+                    DDt(3 * atPoint - 2, 6) = 0.0#
+                    DDt(3 * atPoint - 2, 7) = 0.0#
 
-                    DDt(3 * z_At - 1, 1) = [ON](z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 2) = OH(z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 3) = 0.0#
-                    DDt(3 * z_At - 1, 4) = -OEE(z_At) / 1000.0#
-                    DDt(3 * z_At - 1, 5) = 0.0#
-                    DDt(3 * z_At - 1, 6) = 1.0#
-                    DDt(3 * z_At - 1, 7) = 0.0#
+                    DDt(3 * atPoint - 1, 1) = [ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 2) = OH(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 3) = 0.0#
+                    DDt(3 * atPoint - 1, 4) = -OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint - 1, 5) = 0.0#
+                    DDt(3 * atPoint - 1, 6) = 1.0#
+                    DDt(3 * atPoint - 1, 7) = 0.0#
 
-                    DDt(3 * z_At, 1) = OH(z_At) / 1000.0#
-                    DDt(3 * z_At, 2) = -[ON](z_At) / 1000.0#
-                    DDt(3 * z_At, 3) = OEE(z_At) / 1000.0#
-                    DDt(3 * z_At, 4) = 0.0#
-                    DDt(3 * z_At, 5) = 0.0#
-                    DDt(3 * z_At, 6) = 0.0#
-                    DDt(3 * z_At, 7) = 1.0#
+                    DDt(3 * atPoint, 1) = OH(atPoint) / 1000.0#
+                    DDt(3 * atPoint, 2) = -[ON](atPoint) / 1000.0#
+                    DDt(3 * atPoint, 3) = OEE(atPoint) / 1000.0#
+                    DDt(3 * atPoint, 4) = 0.0#
+                    DDt(3 * atPoint, 5) = 0.0#
+                    DDt(3 * atPoint, 6) = 0.0#
+                    DDt(3 * atPoint, 7) = 1.0#
 
-                Next z_At
+                Next atPoint
 
                 If (NX > 3 * NPT) Then
 
-                    For z_AOB_Backsight = 3 * NPT + 1 To NX
-                        DDt(z_AOB_Backsight, 1) = 0.0#
-                        DDt(z_AOB_Backsight, 2) = 0.0#
-                        DDt(z_AOB_Backsight, 3) = 0.0#
-                        DDt(z_AOB_Backsight, 4) = 0.0#
-                        DDt(z_AOB_Backsight, 5) = 0.0#
-                        DDt(z_AOB_Backsight, 6) = 0.0#
-                        DDt(z_AOB_Backsight, 7) = 0.0#
-                    Next z_AOB_Backsight
+                    For iParam = 3 * NPT + 1 To NX
+                        DDt(iParam, 1) = 0.0#
+                        DDt(iParam, 2) = 0.0#
+                        DDt(iParam, 3) = 0.0#
+                        DDt(iParam, 4) = 0.0#
+                        DDt(iParam, 5) = 0.0#
+                        DDt(iParam, 6) = 0.0#
+                        DDt(iParam, 7) = 0.0#
+                    Next iParam
                 End If
 
             End If  '7 parameter transformation
@@ -317,11 +317,11 @@ Partial Public Class frmFixit4
         End If
 
         ' Normals is ByRef and accumulated with +=, so it must start at zero.
-        For z_AOB_Backsight = 1 To NX ' zero out N
+        For iParam = 1 To NX ' zero out N
             For nYRow = 1 To NX
-                Normals(nYRow, z_AOB_Backsight) = 0.0#
+                Normals(nYRow, iParam) = 0.0#
             Next nYRow
-        Next z_AOB_Backsight
+        Next iParam
 
         For obscount = 1 To nObs
 
@@ -331,27 +331,27 @@ Partial Public Class frmFixit4
 
             ' All eight slots must be cleared. A slope distance with EDMcard fills up to slot 8,
             ' and leftovers would be added again for the next observation.
-            For z_AOB_Backsight = 1 To 8 'zero ParOB()
-                ParOb(z_AOB_Backsight) = 0.0#
-                NumPtsPerObs(z_AOB_Backsight) = 0
-            Next z_AOB_Backsight
+            For iParam = 1 To 8 'zero ParOB()
+                ParOb(iParam) = 0.0#
+                NumPtsPerObs(iParam) = 0
+            Next iParam
 
             TotalR = 0.0#
-            z_At = AtPt(obscount)
-            z_to = TargetPt(obscount)
+            atPoint = AtPt(obscount)
+            toPoint = TargetPt(obscount)
             StdDev = SDev(obscount)
-            PB_Backsight = ArcN(obscount)
+            arcNo = ArcN(obscount)
             ObsType = ObType(obscount)
 
             ' Position observations need no second point. ObsXFrom, Hdist and the rest keep the
             ' previous observation's values and are not read for these types.
             If ObsType <> "EPP" And ObsType <> "NPP" And ObsType <> "HPP" Then
 
-                ObsXFrom = Ee(z_to) - Ee(z_At)
-                ObsYFrom = N(z_to) - N(z_At)
+                ObsXFrom = Ee(toPoint) - Ee(atPoint)
+                ObsYFrom = N(toPoint) - N(atPoint)
                 ' HtHid enters only the height component, so it changes slope distances and zenith
                 ' angles but not len2.
-                ObsHFrom = H(z_to) - H(z_At) + HtHid(obscount)
+                ObsHFrom = H(toPoint) - H(atPoint) + HtHid(obscount)
                 len2 = ObsXFrom * ObsXFrom + ObsYFrom * ObsYFrom
                 len = len2 + ObsHFrom * ObsHFrom
 
@@ -380,46 +380,46 @@ Partial Public Class frmFixit4
                 DEY = ObsYFrom * 206.264806247096 / len2 / StdDev
                 DEX = ObsXFrom * 206.264806247096 / len2 / StdDev
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(z_At)
+                NumPtsPerObs(1) = EPrm(atPoint)
                 ParOb(2) = DEX
-                NumPtsPerObs(2) = NPrm(z_At)
+                NumPtsPerObs(2) = NPrm(atPoint)
                 ParOb(3) = DEY
-                NumPtsPerObs(3) = EPrm(z_to)
+                NumPtsPerObs(3) = EPrm(toPoint)
                 ParOb(4) = -DEX
-                NumPtsPerObs(4) = NPrm(z_to)
+                NumPtsPerObs(4) = NPrm(toPoint)
                 If ObsType = "DIR" Then
                     ParOb(5) = -1.0# / StdDev
                     ' Directions get one orientation unknown per arc and station from OrtN.
                     ' Azimuths get none.
-                    NumPtsPerObs(5) = OrtN(PB_Backsight, z_At)
+                    NumPtsPerObs(5) = OrtN(arcNo, atPoint)
                 End If
                 If ObsType = "PBG" Then
                     ParOb(5) = -1.0# / StdDev
                     ' Plan bearings use OrtN(arc, 1), so one orientation serves the whole arc
                     ' whatever the station.
-                    NumPtsPerObs(5) = OrtN(PB_Backsight, 1)
+                    NumPtsPerObs(5) = OrtN(arcNo, 1)
                 End If
             End If
 
             If ObsType = "ANG" Then
-                z_AOB_From = BSPt(obscount)
-                DEY1 = Ee(z_AOB_From) - Ee(z_At)
-                DEX1 = N(z_AOB_From) - N(z_At)
+                bsPoint = BSPt(obscount)
+                DEY1 = Ee(bsPoint) - Ee(atPoint)
+                DEX1 = N(bsPoint) - N(atPoint)
                 lenBS = DEY1 * DEY1 + DEX1 * DEX1
                 ' The backsight length gets the same 1 m fallback, but without a message.
                 If (lenBS = 0.0#) Then lenBS = 1.0#
                 ParOb(1) = -DEX1 * 206.264806247096 / (lenBS * StdDev)
-                NumPtsPerObs(1) = EPrm(z_AOB_From)
+                NumPtsPerObs(1) = EPrm(bsPoint)
                 ParOb(2) = DEY1 * 206.264806247096 / (lenBS * StdDev)
-                NumPtsPerObs(2) = NPrm(z_AOB_From)
+                NumPtsPerObs(2) = NPrm(bsPoint)
                 ParOb(3) = (-ObsYFrom * 206.264806247096 / len2 + DEX1 * 206.264806247096 / lenBS) / StdDev
-                NumPtsPerObs(3) = EPrm(z_At)
+                NumPtsPerObs(3) = EPrm(atPoint)
                 ParOb(4) = (ObsXFrom * 206.264806247096 / len2 - DEY1 * 206.264806247096 / lenBS) / StdDev
-                NumPtsPerObs(4) = NPrm(z_At)
+                NumPtsPerObs(4) = NPrm(atPoint)
                 ParOb(5) = ObsYFrom * 206.264806247096 / (len2 * StdDev)
-                NumPtsPerObs(5) = EPrm(z_to)
+                NumPtsPerObs(5) = EPrm(toPoint)
                 ParOb(6) = -ObsXFrom * 206.264806247096 / (len2 * StdDev)
-                NumPtsPerObs(6) = NPrm(z_to)
+                NumPtsPerObs(6) = NPrm(toPoint)
             End If
 
 
@@ -427,13 +427,13 @@ Partial Public Class frmFixit4
                 DEY = ObsXFrom / Hdist / StdDev
                 DEX = ObsYFrom / Hdist / StdDev
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(z_At)
+                NumPtsPerObs(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(z_At)
+                NumPtsPerObs(2) = NPrm(atPoint)
                 ParOb(3) = DEY
-                NumPtsPerObs(3) = EPrm(z_to)
+                NumPtsPerObs(3) = EPrm(toPoint)
                 ParOb(4) = DEX
-                NumPtsPerObs(4) = NPrm(z_to)
+                NumPtsPerObs(4) = NPrm(toPoint)
                 If EDMcard Then ParOb(5) = -1.0# / StdDev
                 ' With EDMcard the last two parameters, NX-1 and NX, are the add constant and
                 ' scale shared by all distances. The scale column is Hdist/1000, so a 500 m line
@@ -448,17 +448,17 @@ Partial Public Class frmFixit4
                 DEX = ObsYFrom / (Sdist * StdDev)
                 DEZ = ObsHFrom / (Sdist * StdDev)
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(z_At)
+                NumPtsPerObs(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(z_At)
+                NumPtsPerObs(2) = NPrm(atPoint)
                 ParOb(3) = -DEZ
-                NumPtsPerObs(3) = HPrm(z_At)
+                NumPtsPerObs(3) = HPrm(atPoint)
                 ParOb(4) = DEY
-                NumPtsPerObs(4) = EPrm(z_to)
+                NumPtsPerObs(4) = EPrm(toPoint)
                 ParOb(5) = DEX
-                NumPtsPerObs(5) = NPrm(z_to)
+                NumPtsPerObs(5) = NPrm(toPoint)
                 ParOb(6) = DEZ
-                NumPtsPerObs(6) = HPrm(z_to)
+                NumPtsPerObs(6) = HPrm(toPoint)
                 If EDMcard Then ParOb(7) = -1.0# / StdDev
                 If EDMcard Then NumPtsPerObs(7) = NX - 1
                 If EDMcard Then ParOb(8) = -Sdist / (1000.0# * StdDev)
@@ -472,63 +472,63 @@ Partial Public Class frmFixit4
                 DEX = ObsYFrom * ObsHFrom * 206.264806247096 / (len * Hdist * StdDev)
                 DEZ = -Hdist * 206.264806247096 / (len * StdDev)
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(z_At)
+                NumPtsPerObs(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(z_At)
+                NumPtsPerObs(2) = NPrm(atPoint)
                 ParOb(3) = -DEZ
-                NumPtsPerObs(3) = HPrm(z_At)
+                NumPtsPerObs(3) = HPrm(atPoint)
                 ParOb(4) = DEY
-                NumPtsPerObs(4) = EPrm(z_to)
+                NumPtsPerObs(4) = EPrm(toPoint)
                 ParOb(5) = DEX
-                NumPtsPerObs(5) = NPrm(z_to)
+                NumPtsPerObs(5) = NPrm(toPoint)
                 ParOb(6) = DEZ
-                NumPtsPerObs(6) = HPrm(z_to)
+                NumPtsPerObs(6) = HPrm(toPoint)
             End If
 
             If ObsType = "HEI" Then
                 ParOb(1) = -1.0# / StdDev
-                NumPtsPerObs(1) = HPrm(z_At)
+                NumPtsPerObs(1) = HPrm(atPoint)
                 ParOb(2) = 1.0# / StdDev
-                NumPtsPerObs(2) = HPrm(z_to)
+                NumPtsPerObs(2) = HPrm(toPoint)
             End If
             ' A position observation on a fixed coordinate adds nothing, so its A row stays zero
             ' and its redundancy number comes out as 1.
-            If ObsType = "EPP" And Not FixE(z_At) Then
+            If ObsType = "EPP" And Not FixE(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = EPrm(z_At)
+                NumPtsPerObs(1) = EPrm(atPoint)
             End If
-            If ObsType = "NPP" And Not FixN(z_At) Then
+            If ObsType = "NPP" And Not FixN(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = NPrm(z_At)
+                NumPtsPerObs(1) = NPrm(atPoint)
             End If
-            If ObsType = "HPP" And Not FixH(z_At) Then
+            If ObsType = "HPP" And Not FixH(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = HPrm(z_At)
+                NumPtsPerObs(1) = HPrm(atPoint)
             End If
 
 
             ' Each slot pairs a value in ParOb with a parameter number in NumPtsPerObs. Number 0
             ' is skipped, so a coordinate whose EPrm/NPrm/HPrm is 0 drops out of N and A. Partials
             ' already carry 1/StdDev, so this sum is the weighted A'PA.
-            For z_AOB_Backsight = 1 To 8 ' normals matrix N added directly to the array Normals()
+            For iParam = 1 To 8 ' normals matrix N added directly to the array Normals()
 
                 For nXCol = 1 To 8
 
-                    If NumPtsPerObs(z_AOB_Backsight) > 0 And NumPtsPerObs(nXCol) > 0 Then
-                        Normals(NumPtsPerObs(nXCol), NumPtsPerObs(z_AOB_Backsight)) = Normals(NumPtsPerObs(nXCol), NumPtsPerObs(z_AOB_Backsight)) + ParOb(z_AOB_Backsight) * ParOb(nXCol)
+                    If NumPtsPerObs(iParam) > 0 And NumPtsPerObs(nXCol) > 0 Then
+                        Normals(NumPtsPerObs(nXCol), NumPtsPerObs(iParam)) = Normals(NumPtsPerObs(nXCol), NumPtsPerObs(iParam)) + ParOb(iParam) * ParOb(nXCol)
                     End If
 
                 Next nXCol
 
-            Next z_AOB_Backsight
+            Next iParam
 
-            For z_AOB_Backsight = 1 To 8 ' Part A matrix. 1 row per observation. Store each row in array Av()
+            For iParam = 1 To 8 ' Part A matrix. 1 row per observation. Store each row in array Av()
 
-                If NumPtsPerObs(z_AOB_Backsight) > 0 Then
-                    Av(obscount, NumPtsPerObs(z_AOB_Backsight)) = ParOb(z_AOB_Backsight)
+                If NumPtsPerObs(iParam) > 0 Then
+                    Av(obscount, NumPtsPerObs(iParam)) = ParOb(iParam)
                 End If
 
-            Next z_AOB_Backsight
+            Next iParam
 
         Next obscount
 
@@ -604,9 +604,9 @@ Partial Public Class frmFixit4
         ' This is added after NormTemp was inverted. In a free net Noisek reaches Qx only through
         ' the middle N of the free-net product; in an ordinary net it is inverted along with N.
         If Noisek <> 0 Then 'sim include centering and scale errors
-            For z_AOB_Backsight = 1 To NX
-                Normals(z_AOB_Backsight, z_AOB_Backsight) = Normals(z_AOB_Backsight, z_AOB_Backsight) + Noisek
-            Next z_AOB_Backsight
+            For iParam = 1 To NX
+                Normals(iParam, iParam) = Normals(iParam, iParam) + Noisek
+            Next iParam
         End If
 
         If chkDump.Checked Then txtOut.Text = txtOut.Text + " " & vbCrLf
@@ -713,113 +713,113 @@ Partial Public Class frmFixit4
             ' any other.
             If chkDump.Checked And TotalR < 0.0# Then MsgBox("A redundancy number is less than 0 in obs " & obscount & " r = " & TotalR)
 
-            z_At = AtPt(obscount)
-            z_to = TargetPt(obscount)
+            atPoint = AtPt(obscount)
+            toPoint = TargetPt(obscount)
             StdDev = SDev(obscount)
-            PB_Backsight = ArcN(obscount)
+            arcNo = ArcN(obscount)
             ObsType = ObType(obscount)
-            EDMtype = OBS(obscount)
+            obsValue = OBS(obscount)
 
             If ObsType = "DIR" Then
                 sumDirections = sumDirections + TotalR
                 'plot any directions
-                If (PB_Backsight = 0) Then
-                    txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Direction " & FN(OrgPt(z_At), 5, 0) & FN(OrgPt(z_to), 5, 0) & "      " & dms(EDMtype, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
+                If (arcNo = 0) Then
+                    txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Direction " & FN(OrgPt(atPoint), 5, 0) & FN(OrgPt(toPoint), 5, 0) & "      " & dms(obsValue, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
                 Else
-                    txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Direction " & FN(OrgPt(z_At), 5, 0) & FN(OrgPt(z_to), 5, 0) & FN(PB_Backsight, 5, 0) & " " & dms(EDMtype, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
+                    txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Direction " & FN(OrgPt(atPoint), 5, 0) & FN(OrgPt(toPoint), 5, 0) & FN(arcNo, 5, 0) & " " & dms(obsValue, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
                 End If
 
                 ' numPLines continues from the caller's count and is not reset here.
                 numPLines = numPLines + 1
                 ' Direction lines run from the station to one third of the way to the target.
                 ' Example: station at x = 0 and target at x = 300 end the line at x = 100.
-                PlanLines(numPLines) = "L0 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((2.0! * X(z_At) + X(z_to)) / 3.0!, 10, 3) + FN((2.0! * Y(z_At) + Y(z_to)) / 3.0!, 10, 3)
-                plotarrow(X(z_At), Y(z_At), (2.0! * X(z_At) + X(z_to)) / 3.0!, (2.0! * Y(z_At) + Y(z_to)) / 3.0!, numPLines, PlanLines)
+                PlanLines(numPLines) = "L0 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((2.0! * X(atPoint) + X(toPoint)) / 3.0!, 10, 3) + FN((2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, 10, 3)
+                plotarrow(X(atPoint), Y(atPoint), (2.0! * X(atPoint) + X(toPoint)) / 3.0!, (2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, numPLines, PlanLines)
                 'plot any directions with redun < 0.1
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((2.0! * X(z_At) + X(z_to)) / 3.0!, 10, 3) + FN((2.0! * Y(z_At) + Y(z_to)) / 3.0!, 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((2.0! * X(atPoint) + X(toPoint)) / 3.0!, 10, 3) + FN((2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, 10, 3)
                 End If
             End If
 
             If ObsType = "PBG" Then
                 sumPlanbrgs = sumPlanbrgs + TotalR
-                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Plan Brg  " & FN(OrgPt(z_At), 5, 0) & FN(OrgPt(z_to), 5, 0) & FN(PB_Backsight, 5, 0) & " " & dms(EDMtype, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
+                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Plan Brg  " & FN(OrgPt(atPoint), 5, 0) & FN(OrgPt(toPoint), 5, 0) & FN(arcNo, 5, 0) & " " & dms(obsValue, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
                 numPLines = numPLines + 1
-                PlanLines(numPLines) = "L0 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
+                PlanLines(numPLines) = "L0 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
             End If
 
             If ObsType = "AZI" Then
                 sumAzimuths = sumAzimuths + TotalR
-                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Azimuth   " & FN(OrgPt(z_At), 5, 0) & FN(OrgPt(z_to), 5, 0) & "      " & dms(EDMtype, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
+                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Azimuth   " & FN(OrgPt(atPoint), 5, 0) & FN(OrgPt(toPoint), 5, 0) & "      " & dms(obsValue, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
                 numPLines = numPLines + 1
                 ' Azimuths are drawn to the midpoint; their LR line below uses the one-third point
                 ' like directions.
-                PlanLines(numPLines) = "L3 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((X(z_At) + X(z_to)) / 2.0!, 10, 3) + FN((Y(z_At) + Y(z_to)) / 2.0!, 10, 3)
+                PlanLines(numPLines) = "L3 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((X(atPoint) + X(toPoint)) / 2.0!, 10, 3) + FN((Y(atPoint) + Y(toPoint)) / 2.0!, 10, 3)
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((2.0! * X(z_At) + X(z_to)) / 3.0!, 10, 3) + FN((2.0! * Y(z_At) + Y(z_to)) / 3.0!, 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((2.0! * X(atPoint) + X(toPoint)) / 3.0!, 10, 3) + FN((2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, 10, 3)
                 End If
             End If
 
             If ObsType = "ANG" Then
                 sumAngles = sumAngles + TotalR
-                z_AOB_From = BSPt(obscount)
-                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Angle     " & FN(OrgPt(z_AOB_From), 5, 0) & FN(OrgPt(z_At), 5, 0) & FN(OrgPt(z_to), 5, 0) & " " & dms(EDMtype, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
+                bsPoint = BSPt(obscount)
+                txtOut.Text = txtOut.Text & FN(obscount, 3, 0) & " Angle     " & FN(OrgPt(bsPoint), 5, 0) & FN(OrgPt(atPoint), 5, 0) & FN(OrgPt(toPoint), 5, 0) & " " & dms(obsValue, 1) & FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) & vbCrLf
             End If
 
             If ObsType = "H D" Then
                 sumHDists = sumHDists + TotalR
                 numPLines = numPLines + 1
-                PlanLines(numPLines) = "L1 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " H Distance" + FN(OrgPt(z_At), 5, 0) + FN(OrgPt(z_to), 5, 0) + FN(EDMtype, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                PlanLines(numPLines) = "L1 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " H Distance" + FN(OrgPt(atPoint), 5, 0) + FN(OrgPt(toPoint), 5, 0) + FN(obsValue, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
                 End If
             End If
 
             If ObsType = "HEI" Then
                 SumHeightDiffs = SumHeightDiffs + TotalR
                 numPLines = numPLines + 1
-                PlanLines(numPLines) = "L6 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " Height Df " + FN(OrgPt(z_At), 5, 0) + FN(OrgPt(z_to), 5, 0) + FN(EDMtype, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                PlanLines(numPLines) = "L6 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " Height Df " + FN(OrgPt(atPoint), 5, 0) + FN(OrgPt(toPoint), 5, 0) + FN(obsValue, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
                 End If
             End If
 
             If ObsType = "S D" Then
                 SumSDists = SumSDists + TotalR
                 numPLines = numPLines + 1
-                PlanLines(numPLines) = "L1 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " S Distance" + FN(OrgPt(z_At), 5, 0) + FN(OrgPt(z_to), 5, 0) + FN(EDMtype, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                PlanLines(numPLines) = "L1 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " S Distance" + FN(OrgPt(atPoint), 5, 0) + FN(OrgPt(toPoint), 5, 0) + FN(obsValue, 17, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN(X(z_to), 10, 3) + FN(Y(z_to), 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN(X(toPoint), 10, 3) + FN(Y(toPoint), 10, 3)
                 End If
             End If
 
             If ObsType = "ZA " Then
                 sumZenithAngles = sumZenithAngles + TotalR
                 numPLines = numPLines + 1
-                PlanLines(numPLines) = "L5 " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((2.0! * X(z_At) + X(z_to)) / 3.0!, 10, 3) + FN((2.0! * Y(z_At) + Y(z_to)) / 3.0!, 10, 3)
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " ZA        " + FN(OrgPt(z_At), 5, 0) + FN(OrgPt(z_to), 5, 0) + "      " + dms(EDMtype, 1) + FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) + vbCrLf
+                PlanLines(numPLines) = "L5 " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((2.0! * X(atPoint) + X(toPoint)) / 3.0!, 10, 3) + FN((2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, 10, 3)
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " ZA        " + FN(OrgPt(atPoint), 5, 0) + FN(OrgPt(toPoint), 5, 0) + "      " + dms(obsValue, 1) + FN(StdDev, 9, 1) & "sec" & FN(TotalR, 6, 2) + vbCrLf
                 If TotalR < 0.1 Then
                     numPLines = numPLines + 1
-                    PlanLines(numPLines) = "LR " + FN(X(z_At), 10, 3) + FN(Y(z_At), 10, 3) + FN((2.0! * X(z_At) + X(z_to)) / 3.0!, 10, 3) + FN((2.0! * Y(z_At) + Y(z_to)) / 3.0!, 10, 3)
+                    PlanLines(numPLines) = "LR " + FN(X(atPoint), 10, 3) + FN(Y(atPoint), 10, 3) + FN((2.0! * X(atPoint) + X(toPoint)) / 3.0!, 10, 3) + FN((2.0! * Y(atPoint) + Y(toPoint)) / 3.0!, 10, 3)
                 End If
             End If
 
             If ObsType = "EPP" Then
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " EPP " + FN(OrgPt(z_At), 5, 0) + FN(EDMtype, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " EPP " + FN(OrgPt(atPoint), 5, 0) + FN(obsValue, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
             End If
             If ObsType = "NPP" Then
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " NPP " + FN(OrgPt(z_At), 5, 0) + FN(EDMtype, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " NPP " + FN(OrgPt(atPoint), 5, 0) + FN(obsValue, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
             End If
             If ObsType = "HPP" Then
-                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " HPP " + FN(OrgPt(z_At), 5, 0) + FN(EDMtype, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
+                txtOut.Text = txtOut.Text + FN(obscount, 3, 0) + " HPP " + FN(OrgPt(atPoint), 5, 0) + FN(obsValue, 21, 4) + FN(StdDev, 9, 1) + "mm " + FN(TotalR, 6, 2) + vbCrLf
             End If
         Next obscount
 

@@ -241,7 +241,7 @@ Public Class frmNewInput
         Dim EOSEPP As Boolean
         Dim FIXED As Boolean
         Dim sdEPP, sdNPP, sdHPP As Double
-        Dim blah As Integer
+        Dim ptNumber As Integer
 
         If OpenRTKFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         RTKFile = OpenRTKFileDialog1.FileName
@@ -263,7 +263,7 @@ Public Class frmNewInput
         txtNOut.Text &= "COMMENT    POIN FIX POINT NAME..... EEEEEEEEEEEEEE NNNNNNNNNNNNNN HHHHHHHHHHHHHH" & Chr(13) & Chr(10)
         txtNOut.Text &= "COM EPP    POIN          EEEEEEEEEEEEEE <sdv mm  >" & Chr(13) & Chr(10)
 
-        blah = 0
+        ptNumber = 0
 
 
         While Not EOSEPP 'until end of file
@@ -289,16 +289,16 @@ Public Class frmNewInput
             ' A numeric name becomes the point number. Otherwise the number goes up by one from
             ' the previous point. Example: names 12, A, B give points 12, 13, 14.
             If IsNumeric(Me.Name) Then
-                blah = CInt(Me.Name)
+                ptNumber = CInt(Me.Name)
             Else
-                blah = blah + 1
+                ptNumber = ptNumber + 1
             End If
-            txtNOut.Text &= "COORDINATE" & FNS(blah, 5, 0) & "     " & Mid(Me.Name, 1, 15) & " " & FN(EOS, 14, 3) & " " & FN(NOS, 14, 3) & " " & FN(HOS, 14, 3) & Chr(13) & Chr(10)
+            txtNOut.Text &= "COORDINATE" & FNS(ptNumber, 5, 0) & "     " & Mid(Me.Name, 1, 15) & " " & FN(EOS, 14, 3) & " " & FN(NOS, 14, 3) & " " & FN(HOS, 14, 3) & Chr(13) & Chr(10)
             ' Each RTK point also gets EPP, NPP and HPP lines that repeat its coordinate with the
             ' default standard deviation entered above.
-            txtNOut.Text &= "EPP       " & FNS(blah, 5, 0) & "          " & FN(EOS, 14, 3) & " " & FN(sdEPP, 10, 1) & Chr(13) & Chr(10)
-            txtNOut.Text &= "NPP       " & FNS(blah, 5, 0) & "          " & FN(NOS, 14, 3) & " " & FN(sdNPP, 10, 1) & Chr(13) & Chr(10)
-            txtNOut.Text &= "HPP       " & FNS(blah, 5, 0) & "          " & FN(HOS, 14, 3) & " " & FN(sdHPP, 10, 1) & Chr(13) & Chr(10)
+            txtNOut.Text &= "EPP       " & FNS(ptNumber, 5, 0) & "          " & FN(EOS, 14, 3) & " " & FN(sdEPP, 10, 1) & Chr(13) & Chr(10)
+            txtNOut.Text &= "NPP       " & FNS(ptNumber, 5, 0) & "          " & FN(NOS, 14, 3) & " " & FN(sdNPP, 10, 1) & Chr(13) & Chr(10)
+            txtNOut.Text &= "HPP       " & FNS(ptNumber, 5, 0) & "          " & FN(HOS, 14, 3) & " " & FN(sdHPP, 10, 1) & Chr(13) & Chr(10)
         End While
 
         RTKstream.Close()
