@@ -18,9 +18,7 @@ Partial Public Class frmFixit4
         Dim NoOfNamesX, NoOfNamesY, NoOfNamesH As Integer, Nparams As Short
         Dim TD, TS, TPS, DL, DP, dE, dd1, DiffDist, XDiff, AvX, AvY, AvH As Double
         Dim Line, TitleOut, NOW As String
-        Dim rd As Double = 45 / Math.Atan(1)  ' rd is 45/atn(1), which is 1 radian in degrees, which is 57.29578,
         Dim D1 As Double = Math.Atan(1) / 45  ' D1 is atn(1)/45 which is 1 degree in radians, which is .017453329
-        Dim Pi2 As Double = 4 * Math.Atan(1)  ' pi in radians
         ' Index 0 is never used because every count starts at 1. Limits are 400 points, 5000
         ' observations and 25 arcs.
         PointNumber = New Short(400) {} : TBS = New Short(5000) {} : DoL = New Double(5000) {} : OBS = New Double(5000) {}
@@ -49,7 +47,6 @@ Partial Public Class frmFixit4
         ' net.prn.
         OutFile = VB.Left(InFile, Len(InFile) - 4) + ".prn"
         Dim InputFile As System.IO.StreamReader = New System.IO.StreamReader(InFile)
-        Dim FirstRead As Boolean = True
 
         Dim outputfile As System.IO.StreamWriter = New System.IO.StreamWriter(OutFile, False)
         outputfile.WriteLine("Approximate coordinate generator. FIXIT4 software version: 13 Dec 2023 For Student Learning *** NOT for commercial use.")
@@ -136,7 +133,6 @@ Partial Public Class frmFixit4
         ' This second pass reads observations only after every coordinate line is known, so IntN
         ' can match their point numbers.
         InputFile = New System.IO.StreamReader(InFile)
-        FirstRead = True
         EndOfFile = False ' Only need to read the direction obs from the master file
         WarnedIntN = True  ' Allow just the next warning.
         While Not EndOfFile

@@ -10,7 +10,7 @@ Partial Public Class frmFixit4
         Dim keyword, Ans, kmlout As String
         Dim Pntk(1000) As String
         Dim EPntNo(1000) As Short
-        Dim instreamOpen, DistOnly, HasHead, SDF, Xout, FileDone As Boolean
+        Dim instreamOpen, HasHead, SDF, Xout, FileDone As Boolean
         Dim KmlObs As String
         Dim plotIdNumbers, roundLabels As Boolean
         Dim EP(1000), NP(1000), ELht(1000), LatP(1000), LonP(1000) As Double
@@ -167,9 +167,9 @@ Partial Public Class frmFixit4
                 ' Height is read only when the line reaches column 67 and is rounded to whole
                 ' metres, e.g. 123.6 becomes 124.
                 If Len(lineText) > 66 Then ELht(NumPts) = Math.Round(CDbl(Mid(lineText, 67, 14)), 0)
-                KmlObs = CStr(EPntNo(NumPts)) & " " & Pntk(NumPts) & " " & EP(NumPts) & " " & NP(NumPts) & " " & ELht(NumPts)
+                KmlObs = EPntNo(NumPts) & " " & Pntk(NumPts) & " " & EP(NumPts) & " " & NP(NumPts) & " " & ELht(NumPts)
                 If roundLabels = True Then
-                    KmlObs = CStr(EPntNo(NumPts)) & " " & Pntk(NumPts) & " " & Math.Round(EP(NumPts), 0) & " " & Math.Round(NP(NumPts), 0) & " " & ELht(NumPts)
+                    KmlObs = EPntNo(NumPts) & " " & Pntk(NumPts) & " " & Math.Round(EP(NumPts), 0) & " " & Math.Round(NP(NumPts), 0) & " " & ELht(NumPts)
                 End If
 
                 '   if the East is greater than 200000 then
@@ -242,7 +242,6 @@ Partial Public Class frmFixit4
             ' A second reader rescans the file from the start, because the first one has already
             ' been closed.
             instream2 = New StreamReader(InFile)
-            DistOnly = True
             FileDone = False
 
             Do Until FileDone = True

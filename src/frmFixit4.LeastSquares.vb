@@ -59,7 +59,7 @@ Partial Public Class frmFixit4
         Dim highHeight As Double
         Dim htOffset(), htMean() As Double
         Dim planIdx As Integer
-        Dim firstReaderOpen, coordReaderOpen, obsReaderOpen, misReaderOpen, joinReaderOpen, commentReaderOpen As Boolean
+        Dim firstReaderOpen, coordReaderOpen, obsReaderOpen, misReaderOpen, joinReaderOpen As Boolean
         Dim jdx, kdx As Short
         Dim lineText As String
         Dim makeCommentedFile As Boolean = False
@@ -68,7 +68,6 @@ Partial Public Class frmFixit4
         Dim pixelScale As Single = CSng(txtmmpixel.Text)
         Dim northings() As Double
         Dim rowText As String
-        Dim noiseFlag As Boolean
         Dim noiseValue As Double
         Dim covMatrix(,) As Double
         Dim paramN() As Short
@@ -140,7 +139,6 @@ Partial Public Class frmFixit4
         Dim varE, varN As Single
         Dim noObsFound As Boolean
         Dim plotX(200) As Single
-        Dim fromX, toX As Single
         Dim plotY(200) As Single
         firstTitle = True
         ReDim paramE(200)
@@ -196,7 +194,6 @@ Partial Public Class frmFixit4
         If tip Then outWriter.WriteLine(" With experience you should be able to work without them. ")
         If tip Then outWriter.WriteLine(" These tips are offered without guarantee of relevance or accuracy. Do not rely on them. ")
         If tip Then outWriter.WriteLine(" ")
-        Dim fromY, toY As Single
         Dim tolerance, curvatureErr As Double
         Dim commentFile As String
         Dim commentReader As System.IO.StreamReader
@@ -295,7 +292,6 @@ Partial Public Class frmFixit4
             If code = "GSF" And Mid(lineText, 11, 10) <> "          " Then gridScale = CDbl(Mid(lineText, 11, 10))
             If code = "EIG" Then eigFlag = True
             If code = "NOI" Then
-                noiseFlag = True
                 ' The printed equivalent is 1 / (1000 * sqrt(noise)) metres. A noise of 1
                 ' gives 0.001 m, and a noise of 0.000001 gives 1 m.
                 noiseValue = CDbl(Mid(lineText, 11, 10))
@@ -377,21 +373,21 @@ Partial Public Class frmFixit4
         End If
         outWriter.WriteLine(" ")
         dimText = ""
-        If opt1D.Checked Then dimText = "1D - Heights only adjustment: " & CStr(nHei) & " delta Height observations"
-        If opt2D.Checked Then dimText = "2D adjustment: " & CStr(nDir) & " directions, " & CStr(nHorDist) & " distances"
-        If opt3D.Checked Then dimText = "3D adjustment: " & CStr(nDir) & " directions, " & CStr(nHorDist) & " hor distances, " & CStr(nSlope) & " slope distances, " & CStr(nZa) & " ZA obs"
-        If opt3D.Checked And nHei > 0 Then dimText = dimText & ", " & CStr(nHei) & " delta Height observations"
-        If nEpp > 0 Then dimText = dimText & ", " & CStr(nEpp) & " Easting point position (EPP) observations"
-        If nNpp > 0 Then dimText = dimText & ", " & CStr(nNpp) & " Northing point position (NPP) observations"
-        If nHpp > 0 Then dimText = dimText & ", " & CStr(nHpp) & " Height point position (HPP) observations"
-        If nPbg > 0 Then dimText = dimText & ", " & CStr(nPbg) & " plan bearings"
-        If nAzi > 0 Then dimText = dimText & ", " & CStr(nAzi) & " azimuths"
-        If nAng > 0 Then dimText = dimText & ", " & CStr(nAng) & " angles"
+        If opt1D.Checked Then dimText = "1D - Heights only adjustment: " & nHei & " delta Height observations"
+        If opt2D.Checked Then dimText = "2D adjustment: " & nDir & " directions, " & nHorDist & " distances"
+        If opt3D.Checked Then dimText = "3D adjustment: " & nDir & " directions, " & nHorDist & " hor distances, " & nSlope & " slope distances, " & nZa & " ZA obs"
+        If opt3D.Checked And nHei > 0 Then dimText = dimText & ", " & nHei & " delta Height observations"
+        If nEpp > 0 Then dimText = dimText & ", " & nEpp & " Easting point position (EPP) observations"
+        If nNpp > 0 Then dimText = dimText & ", " & nNpp & " Northing point position (NPP) observations"
+        If nHpp > 0 Then dimText = dimText & ", " & nHpp & " Height point position (HPP) observations"
+        If nPbg > 0 Then dimText = dimText & ", " & nPbg & " plan bearings"
+        If nAzi > 0 Then dimText = dimText & ", " & nAzi & " azimuths"
+        If nAng > 0 Then dimText = dimText & ", " & nAng & " angles"
         outWriter.WriteLine(dimText)
         If nPbg > 0 And nDir > 0 Then MessageBox.Show(" Don't mix plan bearings and directions in same input file, FIXIT orientation parameter problems!")
         If edmFlag Then outWriter.WriteLine("One additive constant and one scale factor will be determined for all distances")
         If gridScale <> 1 Then
-            outWriter.WriteLine(vbCrLf & " All input distances have been multiplied by the grid scale factor: " & CStr(gridScale) & vbCrLf & " H D measurements displayed below are the converted values.")
+            outWriter.WriteLine(vbCrLf & " All input distances have been multiplied by the grid scale factor: " & gridScale & vbCrLf & " H D measurements displayed below are the converted values.")
         End If
         '
         outWriter.WriteLine(" ")
@@ -600,7 +596,7 @@ Partial Public Class frmFixit4
         outWriter.WriteLine(" ")
         If chkDump.Checked Then
             outWriter.WriteLine(" Parameter numbers")
-            outWriter.WriteLine(" There are " & CStr(nFixedE) & " fixed E parameters, " & CStr(nFixedN) & " fixed N parameters, and " & CStr(nFixedH) & " fixed H parameters.")
+            outWriter.WriteLine(" There are " & nFixedE & " fixed E parameters, " & nFixedN & " fixed N parameters, and " & nFixedH & " fixed H parameters.")
             outWriter.WriteLine(" Internal pt num, Orig pt num, Parameter numbers for E N H ")
             For idx = 1 To nPts
                 outWriter.WriteLine(" " & idx & "  " & ptNum(idx) & "  " & paramE(idx) & "  " & paramN(idx) & "  " & paramH(idx))
@@ -791,10 +787,6 @@ Partial Public Class frmFixit4
                 End If
                 If code <> "DNU" Then obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 If code <> "DNU" Then obsCount(obsTo(nObs)) = obsCount(obsTo(nObs)) + 1
-                fromX = plotX(obsFrom(nObs))
-                fromY = plotY(obsFrom(nObs))
-                toX = plotX(obsTo(nObs))
-                toY = plotY(obsTo(nObs))
             End If
 
             If (opt2D.Checked Or opt3D.Checked) And code = "DIR" Then
@@ -817,7 +809,7 @@ Partial Public Class frmFixit4
                     ' the arc-to-chord effect to exceed 3 seconds. The observation itself is
                     ' not corrected.
                     arcToChord = -(northings(obsTo(nObs)) - northings(obsFrom(nObs))) * (eastings(obsTo(nObs)) - 500000.0 + 2 * (eastings(obsFrom(nObs)) - 500000.0)) * (1 - (eastings(obsTo(nObs)) - 500000.0 + 2 * (eastings(obsFrom(nObs)) - 500000.0)) ^ 2 * 9.13481E-16) * 0.000000000847886
-                    If Math.Abs(arcToChord) > 3 Then MessageBox.Show("FIXIT does not correct for arc to chord correction of directions" & vbCrLf & "The line: " & CStr(fromPtNum) & " to " & CStr(toPtNum) & " has approx AtoC of " & FN(arcToChord, 6, 1) & " seconds", "Arc to Chord")
+                    If Math.Abs(arcToChord) > 3 Then MessageBox.Show("FIXIT does not correct for arc to chord correction of directions" & vbCrLf & "The line: " & fromPtNum & " to " & toPtNum & " has approx AtoC of " & FN(arcToChord, 6, 1) & " seconds", "Arc to Chord")
                 End If
                 ' Columns 41-50 give a per-observation sd; when they are blank, the sd comes
                 ' from the DSD defaults and the approximate length.
@@ -826,12 +818,12 @@ Partial Public Class frmFixit4
                     ' Coincident approximate points would divide by zero, so the squared
                     ' distance is set to 1 m². The warning is shown once per run.
                     If horDistSq = 0 And Not warnedSameCoords Then
-                        MessageBox.Show("Two points have same starting coordinates: " & CStr(fromPtNum) & " and " & CStr(toPtNum), "Check input file")
+                        MessageBox.Show("Two points have same starting coordinates: " & fromPtNum & " and " & toPtNum, "Check input file")
                         warnedSameCoords = True ' So we only warn the user once
                     End If
                     If horDistSq = 0 Then horDistSq = 1
                     If horDistSq > 0 And horDistSq <= 1 And Not warnedSameCoords And centringSd <> 0 Then
-                        MessageBox.Show("Two points have starting coordinates that are very close: " & CStr(fromPtNum) & " and " & CStr(toPtNum) & vbCrLf & "That might cause standard deviation of direction observation to be very large if the coordinates are poor" & vbCrLf & "Improve your starting coordinates - possibly by pasting the adjusted coords into input file and readjust", "Check input file")
+                        MessageBox.Show("Two points have starting coordinates that are very close: " & fromPtNum & " and " & toPtNum & vbCrLf & "That might cause standard deviation of direction observation to be very large if the coordinates are poor" & vbCrLf & "Improve your starting coordinates - possibly by pasting the adjusted coords into input file and readjust", "Check input file")
                         warnedSameCoords = True ' So we only warn the user once
                     End If
                     ' Centring counts twice, once at the instrument and once at the target.
@@ -907,7 +899,7 @@ Partial Public Class frmFixit4
                 If orientParam(arcNum, obsFrom(nObs)) = 0 Then
                     nOrient = nOrient + 1
                     If nOrient > 100 Then
-                        MessageBox.Show("Too many orientation parameters " & CStr(nOrient), "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("Too many orientation parameters " & nOrient, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                     orientParam(arcNum, obsFrom(nObs)) = nCoordParams + nOrient
                 End If
@@ -1034,7 +1026,7 @@ Partial Public Class frmFixit4
                 If Len(lineText) < 41 Or Mid(lineText, 41, 10) = "          " Then
                     horDistSq = (eastings(obsFrom(nObs)) - eastings(obsTo(nObs))) ^ 2 + (northings(obsFrom(nObs)) - northings(obsTo(nObs))) ^ 2
                     If horDistSq = 0 Then
-                        MessageBox.Show("Two points have same starting coordinates: " & CStr(fromPtNum) & " and " & CStr(toPtNum), "Check input file", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show("Two points have same starting coordinates: " & fromPtNum & " and " & toPtNum, "Check input file", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         horDistSq = 1
                     End If
                     ' The same centring formula is used as for directions, with a 1 m²
@@ -1088,7 +1080,7 @@ Partial Public Class frmFixit4
                 If orientParam(arcNum, 1) = 0 Then
                     nOrient = nOrient + 1
                     If nOrient > 100 Then
-                        MessageBox.Show("Too many plan orientation parameters " & CStr(nOrient), "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("Too many plan orientation parameters " & nOrient, "Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                     orientParam(arcNum, 1) = nCoordParams + nOrient
                 End If
@@ -1167,7 +1159,7 @@ Partial Public Class frmFixit4
                 slopeApprox = Math.Sqrt((eastings(obsFrom(nObs)) - eastings(obsTo(nObs))) ^ 2 + (northings(obsFrom(nObs)) - northings(obsTo(nObs))) ^ 2 + (heights(obsFrom(nObs)) - heights(obsTo(nObs))) ^ 2)
                 ' Coincident approximate points would divide by zero, so 1 m is used.
                 If slopeApprox = 0 Then
-                    MessageBox.Show("Two points have same starting coordinates: " & CStr(fromPtNum) & " and " & CStr(toPtNum), "Check input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("Two points have same starting coordinates: " & fromPtNum & " and " & toPtNum, "Check input file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     slopeApprox = 1
                 End If
                 If slopeApprox > 120 And Not warnedLongZa Then
@@ -1323,7 +1315,7 @@ Partial Public Class frmFixit4
                 If obsFrom(nObs) = 0 Then nObs = nObs - 1 : Continue Do
                 obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 obsType(nObs) = "EPP"
-                If fixedE(obsFrom(nObs)) Then MessageBox.Show("Don't hold E of point " & CStr(fromPtNum) & " fixed if you want to enter an EPP observation")
+                If fixedE(obsFrom(nObs)) Then MessageBox.Show("Don't hold E of point " & fromPtNum & " fixed if you want to enter an EPP observation")
                 If simFlag Then
                     obsValue(nObs) = eastings(obsFrom(nObs))
                 Else
@@ -1367,7 +1359,7 @@ Partial Public Class frmFixit4
                 If obsFrom(nObs) = 0 Then nObs = nObs - 1 : Continue Do
                 obsCount(obsFrom(nObs)) = obsCount(obsFrom(nObs)) + 1
                 obsType(nObs) = "NPP"
-                If fixedN(obsFrom(nObs)) Then MessageBox.Show("Don't hold N of point " & CStr(fromPtNum) & " fixed if you want to enter an NPP observation")
+                If fixedN(obsFrom(nObs)) Then MessageBox.Show("Don't hold N of point " & fromPtNum & " fixed if you want to enter an NPP observation")
                 If simFlag Then
                     obsValue(nObs) = northings(obsFrom(nObs))
                 Else
@@ -1413,7 +1405,7 @@ Partial Public Class frmFixit4
                 ' An HPP counts toward the height observations that every free height needs in
                 ' 3D.
                 heightObsCount(obsFrom(nObs)) = heightObsCount(obsFrom(nObs)) + 1
-                If fixedH(obsFrom(nObs)) Then MessageBox.Show("Don't hold H of point " & CStr(fromPtNum) & " fixed if you want to enter an HPP observation")
+                If fixedH(obsFrom(nObs)) Then MessageBox.Show("Don't hold H of point " & fromPtNum & " fixed if you want to enter an HPP observation")
                 If simFlag Then
                     obsValue(nObs) = heights(obsFrom(nObs))
                 Else
@@ -1465,7 +1457,7 @@ Partial Public Class frmFixit4
             ' A single direction only determines its own orientation unknown and adds nothing
             ' to the coordinates, so the run stops.
             If dirCount(idx) = 1 Then
-                MessageBox.Show("There is only one direction observation From point " & CStr(ptNum(idx)) & vbCrLf & "To solve for orientation parameters there needs to be 2 or more directions" & vbCrLf & "eg in a traverse you need to enter back and forward directions like ..." & vbCrLf & "DIR 2 1 " & vbCrLf & "DIR 2 3 ", "Fatal error", MessageBoxButtons.OK)
+                MessageBox.Show("There is only one direction observation From point " & ptNum(idx) & vbCrLf & "To solve for orientation parameters there needs to be 2 or more directions" & vbCrLf & "eg in a traverse you need to enter back and forward directions like ..." & vbCrLf & "DIR 2 1 " & vbCrLf & "DIR 2 3 ", "Fatal error", MessageBoxButtons.OK)
                 outWriter.Close()
                 Exit Sub
             End If
@@ -1474,7 +1466,7 @@ Partial Public Class frmFixit4
             If obsCount(idx) = 1 Then
                 If opt1D.Checked Or fixedE(idx) Or fixedN(idx) Then 'Do nothing
                 Else
-                    MessageBox.Show("There is only one observation To or From point " & CStr(ptNum(idx)), "Warning")
+                    MessageBox.Show("There is only one observation To or From point " & ptNum(idx), "Warning")
                 End If
             End If
         Next idx
@@ -1483,7 +1475,6 @@ Partial Public Class frmFixit4
             commentFile = Strings.Left(InFile, Len(InFile) - 4) & "_C.inp"
             commentWriter = New System.IO.StreamWriter(commentFile, False)
             commentReader = New System.IO.StreamReader(InFile)
-            commentReaderOpen = True
             atEnd = False
             Do Until atEnd
                 lineText = commentReader.ReadLine
@@ -1523,7 +1514,7 @@ Partial Public Class frmFixit4
         ' This redundancy check only warns; the solution is still attempted.
         If (nObs - nParams) < 0 Then MessageBox.Show(" There are not enough observations, or there are too many parameters, are enough parameters held fixed?")
         '
-        outWriter.WriteLine("There are " & CStr(nCoordParams) & " coordinate parameters, " & CStr(nOrient) & " orientation parameters and " & CStr(nObs) & " observations")
+        outWriter.WriteLine("There are " & nCoordParams & " coordinate parameters, " & nOrient & " orientation parameters and " & nObs & " observations")
         outWriter.WriteLine(" ")
         ' No points held fixed, so a free net solution
         If (opt1D.Checked And nParams = nPts) Or (opt2D.Checked And nCoordParams = 2 * nPts) Or (opt3D.Checked And nCoordParams = 3 * nPts And Not l1Flag) Then
@@ -1542,9 +1533,9 @@ Partial Public Class frmFixit4
             If opt3D.Checked Then nDatumParams = 4
             If opt3D.Checked And nSlope = 0 Then nDatumParams = 5
             If opt3D.Checked And (nEpp + nNpp + nHpp) > 4 Then nDatumParams = 0
-            If nDatumParams > 0 Then MessageBox.Show("Free Net solution using Caspary's equations has been applied" & vbCrLf & CStr(nDatumParams) & " Datum transformation parameters because No parameters are held fixed and no Bayesian data")
+            If nDatumParams > 0 Then MessageBox.Show("Free Net solution using Caspary's equations has been applied" & vbCrLf & nDatumParams & " Datum transformation parameters because No parameters are held fixed and no Bayesian data")
             If StaffV And opt3D.Checked Then nDatumParams = CShort(InputBox("Do you want a 3 parameter (3 shifts) " & vbCrLf & "or 4 parameter (1 rotn 3 shift) " & vbCrLf & "or 5 parameter (1 scale 1 rotn 3 shift) or " & vbCrLf & "7 parmeter freenet?", "Free Net Parameter model", "4"))
-            If nDatumParams > 0 Then outWriter.WriteLine("Free Net solution using Caspary's equations, no points held fixed, " & CStr(nDatumParams) & " Datum transformation parameters applied")
+            If nDatumParams > 0 Then outWriter.WriteLine("Free Net solution using Caspary's equations, no points held fixed, " & nDatumParams & " Datum transformation parameters applied")
             If opt1D.Checked And nDatumParams = 1 Then outWriter.WriteLine("Free Net uses one height shift Datum transformation parameter. Based on input coordinates of all points." & vbCrLf)
             If opt2D.Checked And nDatumParams = 3 Then outWriter.WriteLine("Free Net uses one rotation, a shift in E and a shift in N as Datum transformation parameters. Based on input coordinates of all points." & vbCrLf)
             If opt2D.Checked And nDatumParams = 4 Then outWriter.WriteLine("Free Net uses a scale factor, one rotation, a shift in E and a shift in N as Datum transformation parameters. Based on input coordinates of all points." & vbCrLf)
@@ -1580,7 +1571,7 @@ Partial Public Class frmFixit4
                     ' 3, then increased to 4.
                     nLoopPts = CShort((lineLen - 10) / 5)
                     If nLoopPts * 5 + 10 < lineLen Then nLoopPts = nLoopPts + 1 'Extra point in a part field
-                    If nLoopPts > 30 Then MessageBox.Show(CStr(nLoopPts) & " is Too many points in misclose calc / loop. Do the calculations manually instead.")
+                    If nLoopPts > 30 Then MessageBox.Show(nLoopPts & " is Too many points in misclose calc / loop. Do the calculations manually instead.")
                     '
                     For idx = 1 To nLoopPts
                         ' Point idx is read from column 6 + 5*idx, so point 1 is in columns
@@ -1754,7 +1745,7 @@ Partial Public Class frmFixit4
                     plotell(plotX(idx), plotY(idx), semiMajor * pixelScale, semiMinor * pixelScale, ellBearing, nPlanLines, PlanLines)
                 End If
                 If semiMajor >= 10000 Then
-                    MessageBox.Show(" An error ellipse with semi major axis larger than 10 metres was calculated but not plotted for point " & CStr(ptNum(idx)))
+                    MessageBox.Show(" An error ellipse with semi major axis larger than 10 metres was calculated but not plotted for point " & ptNum(idx))
                 End If
             Next idx
         End If
@@ -1882,7 +1873,7 @@ Partial Public Class frmFixit4
                 End If
             Next idx
         End If
-        If StaffV Then lblStatus.Text = vbCrLf & "Number of lines in Plan array " & CStr(nPlanLines)
+        If StaffV Then lblStatus.Text = vbCrLf & "Number of lines in Plan array " & nPlanLines
 
         ' The count of plan lines tells rePlot how many PlanLines entries to draw.
         txtnPl.Text = CStr(nPlanLines)
@@ -1941,7 +1932,7 @@ L0:
             If nPlanLines >= maxnumplanlines Or idx >= maxnumplanlines Then
                 MessageBox.Show("Too many lines to draw. " & vbCrLf & "Turn off error ellipse plot or contact J Smith to recompile program")
             End If
-            MessageBox.Show(CStr(nPlanLines) & " numPLines, i = " & CStr(idx) & "  " & CStr(semiMajor) & " smaj", "Sorry about to crash")
+            MessageBox.Show(nPlanLines & " numPLines, i = " & idx & "  " & semiMajor & " smaj", "Sorry about to crash")
         End If
         ' Closes whichever of the three main pass readers were opened. The flags stay True
         ' after a normal close, so a reader may be closed a second time here.

@@ -21,10 +21,9 @@ Partial Public Class frmFixit4
         Dim VPBR As Double
         Dim VZR As Double 'Temporary vTPv before adding to overall vTPv
         Dim VRAD As Double 'vTPv for radius offsets
-        Dim VEPP, VNPP, VHPP As Double 'Temporary v TPv for plan and height point coords
+        Dim VHPP As Double 'Temporary v TPv for plan and height point coords
         Dim AZ As Double 'Temfile horizontal and slope distances
         Dim HD As Double
-        Dim VRDP As Double 'Temfile vTPv for r,d,p
         Dim dDir As Double 'Azimuth difference
         Dim OBm As Double
         Dim nFrom, nTo, nBSFrom As Int16 'Temfile from and to points and Backsight from point

@@ -35,7 +35,6 @@ Partial Public Class frmFixit4
         Dim greenpen As Pen = Pens.Green
         Dim bluepen As Pen = Pens.Blue
         Dim blkPen As Pen = Pens.Black
-        Dim Maroonpen As Pen = Pens.Maroon
         Dim Redpen As Pen = Pens.Red
         Dim brownpen As Pen = Pens.Brown
         Dim Redbrush As Brush = Brushes.Red
@@ -48,7 +47,6 @@ Partial Public Class frmFixit4
         Dim ZApen As Pen = New Pen(Color.Purple, 1)
         ZApen.DashStyle = Drawing2D.DashStyle.Custom
         Dim Font18 As Font = New Font("Arial", 18)
-        Dim font9 As System.Drawing.Font = Me.Font
         ZApen.DashPattern = New Single() {12, 12}
         ZApen.EndCap = LineCap.ArrowAnchor
         Dim imgPlan As Bitmap = New Bitmap(picPlan.Width, picPlan.Height)

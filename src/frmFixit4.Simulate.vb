@@ -21,7 +21,6 @@ Partial Public Class frmFixit4
         Dim ierr As Short
         Dim Av(,) As Double
         Dim sumDirections, sumPlanbrgs, sumAngles, sumAzimuths, sumZenithAngles, sumHDists, SumSDists, SumHeightDiffs As Double
-        Dim EstW, ObsW As Single
         Dim ObsXFrom, ObsYFrom, ObsHFrom, Hdist, Sdist As Double
         Dim Qx(NX, NX) As Double
         Dim DFReduce, Nreduce As Boolean
@@ -40,8 +39,6 @@ Partial Public Class frmFixit4
         ReDim [ON](NPT)
         ReDim OH(NPT)
         ReDim DDt(NX, 7) ' used if free net solution is carried out
-        Dim RadtoSec As Double
-        RadtoSec = System.Math.Atan(1.0#) / 45.0#
         On Error GoTo L0
 
         ReDim Av(nObs, NX)
@@ -860,7 +857,6 @@ Partial Public Class frmFixit4
             txtOut.Text = txtOut.Text + " "
         End If
 
-        ObsW = EstW
         lblStatus.Text = "Finished Sim Obs"
         lblStatus.Refresh()
         Cursor = Cursors.Default

@@ -239,7 +239,6 @@ Public Class frmNewInput
         Dim DataLine(4) As String
         Dim EOS, HOS, NOS As Double
         Dim EOSEPP As Boolean
-        Dim FIXED As Boolean
         Dim sdEPP, sdNPP, sdHPP As Double
         Dim ptNumber As Integer
 
@@ -247,8 +246,6 @@ Public Class frmNewInput
         RTKFile = OpenRTKFileDialog1.FileName
         'this opens the input file stream for reading
         RTKstream = New System.IO.StreamReader(RTKFile)
-        ' FIXED is set here and not read again in this handler.
-        FIXED = True
 
         On Error GoTo Errhand
 
@@ -336,23 +333,21 @@ Errhand:
         Dim EOS, NOS, HOS As Double
         Dim StrPos, DotPos As Integer
         Dim EOFF As Boolean
-        Dim FIXED As Boolean
         Dim Ptno, iline As Integer
-        Dim SDMult, RtoD As Double
+        Dim SDMult, DtoR As Double
 
         Dim SokMan As Integer '1 = Dir/H Dist, 2= Dir/H Dist/deltaH, 3 = Dir/ZA/S Dist
         If OpenSokFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         SokFile = OpenSokFileDialog1.FileName
         'this opens the input file stream for reading
         Sokstream = New System.IO.StreamReader(SokFile)
-        FIXED = True
 
         iline = 0 'Tracking the line number of the sok file FOR BAD ERROR TRAPPING
 
         On Error GoTo Errhand
         SokMan = CInt(InputBox("Enter 1 for Dir, H Dist a 2D traverse" & Chr(13) & Chr(10) & "Enter 2 for Dir, H Dist, Delta Height a 3D control" & Chr(13) & Chr(10) & "Enter 3 for Dir, ZA, S Dist", "Output data type?", "1"))
         'deg to rad conversion factor
-        RtoD = Math.Atan(1.0) / 45.0
+        DtoR = Math.Atan(1.0) / 45.0
 
         'initialise instrument and target heights to 0
         InsH = 0
@@ -479,14 +474,14 @@ Errhand:
                 If SokMan = 2 Then
                     ' Horizontal distance is scale factor times slope distance times sin(ZA), made
                     ' positive. Example: SF 1, SD 100.000 and ZA 88° give 99.939.
-                    HE = SDMult * SD * Math.Sin(DirD1 * RtoD)
+                    HE = SDMult * SD * Math.Sin(DirD1 * DtoR)
                     If HE < 0 Then
                         HE = -HE
                     End If
                     ' Height difference is SD times cos(ZA) plus instrument height minus target
                     ' height, with no scale factor. Example: SD 100.000, ZA 88°, Hi 1.500 and Ht
                     ' 1.600 give 3.490 + 1.500 - 1.600 = 3.390.
-                    HD = SD * Math.Cos(DirD1 * RtoD) + InsH - TarH
+                    HD = SD * Math.Cos(DirD1 * DtoR) + InsH - TarH
 
                     txtNOut.Text &= "DIRECTION                 " & DirD1Str & "             " & DirTyp & " " & DirType & Chr(13) & Chr(10)
                     txtNOut.Text &= "H DISTANCE               " & FN(HE, 14, 3) & "           " & DirType & Chr(13) & Chr(10)
@@ -494,7 +489,7 @@ Errhand:
                 End If
                 If SokMan = 1 Then
                     'calculate H dist data
-                    HE = SDMult * SD * Math.Sin(DirD1 * RtoD)
+                    HE = SDMult * SD * Math.Sin(DirD1 * DtoR)
                     If HE < 0 Then HE = -HE
 
                     txtNOut.Text &= "DIRECTION                 " & DirD1Str & "             " & DirTyp & " " & DirType & Chr(13) & Chr(10)
@@ -525,16 +520,14 @@ Errhand:
         Dim SD, HD, DHD As Double
         Dim EOS, NOS, HOS As Double
         Dim EOFF As Boolean
-        Dim FIXED As Boolean
         Dim Ptno, iline As Integer
-        Dim SDMult, RtoD As Double
+        Dim SDMult, DtoR As Double
 
         Dim FOIFMan As Integer '1 = Dir/H Dist, 2= Dir/H Dist/deltaH, 3 = Dir/ZA/S Dist
         If OpenFOIFDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         FOIFFile = OpenFOIFDialog1.FileName
         'this opens the input file stream for reading
         FOIFstream = New System.IO.StreamReader(FOIFFile)
-        FIXED = True
 
         iline = 0 'Tracking the line number of the FOIF file FOR BAD ERROR TRAPPING
 
@@ -543,7 +536,7 @@ Errhand:
         ' distance and height difference, and 3 for direction, zenith and slope distance.
         FOIFMan = CInt(InputBox("Enter 1 for Dir, H Dist a 2D traverse" & Chr(13) & Chr(10) & "Enter 2 for Dir, H Dist, Delta Height a 3D control" & Chr(13) & Chr(10) & "Enter 3 for Dir, ZA, S Dist", "Output data type?", "1"))
         'deg to rad conversion factor
-        RtoD = Math.Atan(1.0) / 45.0
+        DtoR = Math.Atan(1.0) / 45.0
 
         'initialise instrument and target heights to 0
         InsH = 0
@@ -657,12 +650,12 @@ Errhand:
                 If FOIFMan = 2 Then
                     ' Scaled horizontal distance is taken from slope distance and zenith angle,
                     ' the same as the Sokkia reader.
-                    DHD = SDMult * SD * Math.Sin(DirD1 * RtoD)
+                    DHD = SDMult * SD * Math.Sin(DirD1 * DtoR)
                     If DHD < 0 Then
                         DHD = -DHD
                     End If
                     'HD = cos(H dist fwd)*Sdist + Instht on backsight - Tarheight on fwd sight
-                    HD = SD * Math.Cos(DirD1 * RtoD) + InsH - TarH
+                    HD = SD * Math.Cos(DirD1 * DtoR) + InsH - TarH
 
                     txtNOut.Text &= "DIRECTION                 " & Dir1 & "             " & DirType & " ID" & CStr(Ptno) & Chr(13) & Chr(10)
                     txtNOut.Text &= "H DISTANCE               " & FN(DHD, 14, 3) & "            ID" & CStr(Ptno) & Chr(13) & Chr(10)
@@ -670,7 +663,7 @@ Errhand:
                 End If
                 If FOIFMan = 1 Then
                     'calculate H dist data
-                    DHD = SDMult * SD * Math.Sin(DirD1 * RtoD)
+                    DHD = SDMult * SD * Math.Sin(DirD1 * DtoR)
                     If DHD < 0 Then DHD = -DHD
                     txtNOut.Text &= "DIRECTION                 " & Dir1 & "             " & DirType & " ID" & CStr(Ptno) & Chr(13) & Chr(10)
                     txtNOut.Text &= "H DISTANCE               " & FN(DHD, 14, 3) & "            ID" & CStr(Ptno) & Chr(13) & Chr(10)
