@@ -10,7 +10,7 @@ Partial Public Class frmFixit4
     ''' </summary>
     Private Sub SIMULATE(ByVal nObs As Short, ByVal NPT As Short, ByVal NX As Short, ByRef N_U As Short, ByVal OrgPt() As Short, ByVal AtPt() As Short, ByVal TargetPt() As Short, ByVal BSPt() As Short, ByVal OrtN(,) As Short, ByVal ObType() As String, ByVal Ee() As Double, ByVal N() As Double, ByVal H() As Double, ByVal OBS() As Double, ByVal HtHid() As Double, ByVal HtHiM() As Double, ByVal SDev() As Double, ByRef Normals(,) As Double, ByVal FixE() As Boolean, ByVal FixN() As Boolean, ByVal FixH() As Boolean, ByVal ArcN() As Short, ByVal X() As Single, ByVal Y() As Single, ByVal EDMcard As Boolean, ByVal EPrm() As Short, ByVal NPrm() As Short, ByVal HPrm() As Short, ByVal numCoordParam As Short, ByVal numPBg As Short, ByVal Eigen As Boolean, ByVal Noisek As Double, ByRef numPLines As Integer, ByRef PlanLines() As String, ByVal numTransParams As Short)
 
-        Dim NumPtsPerObs() As Integer, ParOb() As Double
+        Dim ParNum() As Integer, ParOb() As Double
         Dim len2, len, lenBS As Double
         Dim atPoint As Integer, tempStr As String
         Dim toPoint As Integer, arcNo As Integer, bsPoint, iParam, obscount As Integer
@@ -31,7 +31,7 @@ Partial Public Class frmFixit4
         Dim DDt(,) As Double ' used if free net solution is carried out
 
         ReDim ParOb(8)
-        ReDim NumPtsPerObs(8)
+        ReDim ParNum(8)
         ReDim AddC(NX)
         ReDim NormTemp(NX, NX)
         ReDim QxDDt(NX, NX)
@@ -330,7 +330,7 @@ Partial Public Class frmFixit4
             ' and leftovers would be added again for the next observation.
             For iParam = 1 To 8 'zero ParOB()
                 ParOb(iParam) = 0.0#
-                NumPtsPerObs(iParam) = 0
+                ParNum(iParam) = 0
             Next iParam
 
             TotalR = 0.0#
@@ -377,24 +377,24 @@ Partial Public Class frmFixit4
                 DEY = ObsYFrom * 206.264806247096 / len2 / StdDev
                 DEX = ObsXFrom * 206.264806247096 / len2 / StdDev
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(atPoint)
+                ParNum(1) = EPrm(atPoint)
                 ParOb(2) = DEX
-                NumPtsPerObs(2) = NPrm(atPoint)
+                ParNum(2) = NPrm(atPoint)
                 ParOb(3) = DEY
-                NumPtsPerObs(3) = EPrm(toPoint)
+                ParNum(3) = EPrm(toPoint)
                 ParOb(4) = -DEX
-                NumPtsPerObs(4) = NPrm(toPoint)
+                ParNum(4) = NPrm(toPoint)
                 If ObsType = "DIR" Then
                     ParOb(5) = -1.0# / StdDev
                     ' Directions get one orientation unknown per arc and station from OrtN.
                     ' Azimuths get none.
-                    NumPtsPerObs(5) = OrtN(arcNo, atPoint)
+                    ParNum(5) = OrtN(arcNo, atPoint)
                 End If
                 If ObsType = "PBG" Then
                     ParOb(5) = -1.0# / StdDev
                     ' Plan bearings use OrtN(arc, 1), so one orientation serves the whole arc
                     ' whatever the station.
-                    NumPtsPerObs(5) = OrtN(arcNo, 1)
+                    ParNum(5) = OrtN(arcNo, 1)
                 End If
             End If
 
@@ -406,17 +406,17 @@ Partial Public Class frmFixit4
                 ' The backsight length gets the same 1 m fallback, but without a message.
                 If (lenBS = 0.0#) Then lenBS = 1.0#
                 ParOb(1) = -DEX1 * 206.264806247096 / (lenBS * StdDev)
-                NumPtsPerObs(1) = EPrm(bsPoint)
+                ParNum(1) = EPrm(bsPoint)
                 ParOb(2) = DEY1 * 206.264806247096 / (lenBS * StdDev)
-                NumPtsPerObs(2) = NPrm(bsPoint)
+                ParNum(2) = NPrm(bsPoint)
                 ParOb(3) = (-ObsYFrom * 206.264806247096 / len2 + DEX1 * 206.264806247096 / lenBS) / StdDev
-                NumPtsPerObs(3) = EPrm(atPoint)
+                ParNum(3) = EPrm(atPoint)
                 ParOb(4) = (ObsXFrom * 206.264806247096 / len2 - DEY1 * 206.264806247096 / lenBS) / StdDev
-                NumPtsPerObs(4) = NPrm(atPoint)
+                ParNum(4) = NPrm(atPoint)
                 ParOb(5) = ObsYFrom * 206.264806247096 / (len2 * StdDev)
-                NumPtsPerObs(5) = EPrm(toPoint)
+                ParNum(5) = EPrm(toPoint)
                 ParOb(6) = -ObsXFrom * 206.264806247096 / (len2 * StdDev)
-                NumPtsPerObs(6) = NPrm(toPoint)
+                ParNum(6) = NPrm(toPoint)
             End If
 
 
@@ -424,20 +424,20 @@ Partial Public Class frmFixit4
                 DEY = ObsXFrom / Hdist / StdDev
                 DEX = ObsYFrom / Hdist / StdDev
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(atPoint)
+                ParNum(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(atPoint)
+                ParNum(2) = NPrm(atPoint)
                 ParOb(3) = DEY
-                NumPtsPerObs(3) = EPrm(toPoint)
+                ParNum(3) = EPrm(toPoint)
                 ParOb(4) = DEX
-                NumPtsPerObs(4) = NPrm(toPoint)
+                ParNum(4) = NPrm(toPoint)
                 If EDMcard Then ParOb(5) = -1.0# / StdDev
                 ' With EDMcard the last two parameters, NX-1 and NX, are the add constant and
                 ' scale shared by all distances. The scale column is Hdist/1000, so a 500 m line
                 ' gives 0.5 per unit of scale.
-                If EDMcard Then NumPtsPerObs(5) = NX - 1
+                If EDMcard Then ParNum(5) = NX - 1
                 If EDMcard Then ParOb(6) = -Hdist / 1000.0# / StdDev
-                If EDMcard Then NumPtsPerObs(6) = NX
+                If EDMcard Then ParNum(6) = NX
             End If
 
             If ObsType = "S D" Then
@@ -445,21 +445,21 @@ Partial Public Class frmFixit4
                 DEX = ObsYFrom / (Sdist * StdDev)
                 DEZ = ObsHFrom / (Sdist * StdDev)
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(atPoint)
+                ParNum(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(atPoint)
+                ParNum(2) = NPrm(atPoint)
                 ParOb(3) = -DEZ
-                NumPtsPerObs(3) = HPrm(atPoint)
+                ParNum(3) = HPrm(atPoint)
                 ParOb(4) = DEY
-                NumPtsPerObs(4) = EPrm(toPoint)
+                ParNum(4) = EPrm(toPoint)
                 ParOb(5) = DEX
-                NumPtsPerObs(5) = NPrm(toPoint)
+                ParNum(5) = NPrm(toPoint)
                 ParOb(6) = DEZ
-                NumPtsPerObs(6) = HPrm(toPoint)
+                ParNum(6) = HPrm(toPoint)
                 If EDMcard Then ParOb(7) = -1.0# / StdDev
-                If EDMcard Then NumPtsPerObs(7) = NX - 1
+                If EDMcard Then ParNum(7) = NX - 1
                 If EDMcard Then ParOb(8) = -Sdist / (1000.0# * StdDev)
-                If EDMcard Then NumPtsPerObs(8) = NX
+                If EDMcard Then ParNum(8) = NX
                 If DFReduce Then ParOb(8) = -Hdist / (1000.0# * StdDev)
             End If
 
@@ -469,50 +469,50 @@ Partial Public Class frmFixit4
                 DEX = ObsYFrom * ObsHFrom * 206.264806247096 / (len * Hdist * StdDev)
                 DEZ = -Hdist * 206.264806247096 / (len * StdDev)
                 ParOb(1) = -DEY
-                NumPtsPerObs(1) = EPrm(atPoint)
+                ParNum(1) = EPrm(atPoint)
                 ParOb(2) = -DEX
-                NumPtsPerObs(2) = NPrm(atPoint)
+                ParNum(2) = NPrm(atPoint)
                 ParOb(3) = -DEZ
-                NumPtsPerObs(3) = HPrm(atPoint)
+                ParNum(3) = HPrm(atPoint)
                 ParOb(4) = DEY
-                NumPtsPerObs(4) = EPrm(toPoint)
+                ParNum(4) = EPrm(toPoint)
                 ParOb(5) = DEX
-                NumPtsPerObs(5) = NPrm(toPoint)
+                ParNum(5) = NPrm(toPoint)
                 ParOb(6) = DEZ
-                NumPtsPerObs(6) = HPrm(toPoint)
+                ParNum(6) = HPrm(toPoint)
             End If
 
             If ObsType = "HEI" Then
                 ParOb(1) = -1.0# / StdDev
-                NumPtsPerObs(1) = HPrm(atPoint)
+                ParNum(1) = HPrm(atPoint)
                 ParOb(2) = 1.0# / StdDev
-                NumPtsPerObs(2) = HPrm(toPoint)
+                ParNum(2) = HPrm(toPoint)
             End If
             ' A position observation on a fixed coordinate adds nothing, so its A row stays zero
             ' and its redundancy number comes out as 1.
             If ObsType = "EPP" And Not FixE(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = EPrm(atPoint)
+                ParNum(1) = EPrm(atPoint)
             End If
             If ObsType = "NPP" And Not FixN(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = NPrm(atPoint)
+                ParNum(1) = NPrm(atPoint)
             End If
             If ObsType = "HPP" And Not FixH(atPoint) Then
                 ParOb(1) = 1.0# / StdDev
-                NumPtsPerObs(1) = HPrm(atPoint)
+                ParNum(1) = HPrm(atPoint)
             End If
 
 
-            ' Each slot pairs a value in ParOb with a parameter number in NumPtsPerObs. Number 0
+            ' Each slot pairs a value in ParOb with a parameter number in ParNum. Number 0
             ' is skipped, so a coordinate whose EPrm/NPrm/HPrm is 0 drops out of N and A. Partials
             ' already carry 1/StdDev, so this sum is the weighted A'PA.
             For iParam = 1 To 8 ' normals matrix N added directly to the array Normals()
 
                 For nXCol = 1 To 8
 
-                    If NumPtsPerObs(iParam) > 0 And NumPtsPerObs(nXCol) > 0 Then
-                        Normals(NumPtsPerObs(nXCol), NumPtsPerObs(iParam)) = Normals(NumPtsPerObs(nXCol), NumPtsPerObs(iParam)) + ParOb(iParam) * ParOb(nXCol)
+                    If ParNum(iParam) > 0 And ParNum(nXCol) > 0 Then
+                        Normals(ParNum(nXCol), ParNum(iParam)) = Normals(ParNum(nXCol), ParNum(iParam)) + ParOb(iParam) * ParOb(nXCol)
                     End If
 
                 Next nXCol
@@ -521,8 +521,8 @@ Partial Public Class frmFixit4
 
             For iParam = 1 To 8 ' Part A matrix. 1 row per observation. Store each row in array Av()
 
-                If NumPtsPerObs(iParam) > 0 Then
-                    Av(obscount, NumPtsPerObs(iParam)) = ParOb(iParam)
+                If ParNum(iParam) > 0 Then
+                    Av(obscount, ParNum(iParam)) = ParOb(iParam)
                 End If
 
             Next iParam

@@ -238,7 +238,7 @@ Public Class frmNewInput
         Dim Line As String
         Dim DataLine(4) As String
         Dim EOS, HOS, NOS As Double
-        Dim EOSEPP As Boolean
+        Dim EOFF As Boolean
         Dim sdEPP, sdNPP, sdHPP As Double
         Dim ptNumber As Integer
 
@@ -263,13 +263,13 @@ Public Class frmNewInput
         ptNumber = 0
 
 
-        While Not EOSEPP 'until end of file
+        While Not EOFF 'until end of file
 
             Line = RTKstream.ReadLine() 'read a line
 
             'Tests if end of File
             If Line Is Nothing Then
-                EOSEPP = True
+                EOFF = True
                 Exit While
             End If
             DataLine = Split(Line, ",")
