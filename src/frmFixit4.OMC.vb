@@ -21,7 +21,7 @@ Partial Public Class frmFixit4
         Dim VPBR As Double
         Dim VZR As Double 'Temporary vTPv before adding to overall vTPv
         Dim VRAD As Double 'vTPv for radius offsets
-        Dim VHPP As Double 'Temporary v TPv for plan and height point coords
+        Dim VHPP As Double 'Temporary v TPv for height point coords
         Dim AZ As Double 'Temfile horizontal and slope distances
         Dim HD As Double
         Dim dDir As Double 'Azimuth difference
